@@ -1,0 +1,1 @@
+Public Delegate Sub degStatusEvent(sts As mduJsonDt.eStatus)
