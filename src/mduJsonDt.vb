@@ -11,6 +11,7 @@ Public Module mduJsonDt
         BuyReq = 4      '購入申請中
         Payment = 8     '決済完了
         Permission = 16 '承認
+        Readied = ConfirmCd Or Trial '購入申請前の状態
     End Enum
 
     Private Const cSTS_MODU As Integer = 71 '偶数をそのまま表示されると使ったかわかってしまうので自明でないように。適当な素数。
