@@ -117,7 +117,7 @@ Public Class frmMain
                 btnBuy.Visible = True
             End If
         End If
-        If sts >= eStatus.Payment Then
+        If sts >= eStatus.BuyReq Then
             txtUserId.Text = GetSettingsSerId9()
             lblUserId.Visible = True
             txtUserId.Visible = True
