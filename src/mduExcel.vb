@@ -1082,7 +1082,8 @@ Module mduExcel
                 sLtMan = sLtMan.Substring(pos + 1)
             End If
         Next
-        val = Decimal.Parse(sLtMan)
+        ' Nothing after the last unit counts as zero: "3百" gives 300.
+        val = If(sLtMan = "", 0D, Decimal.Parse(sLtMan))
         Return ltMan + val
     End Function
 
