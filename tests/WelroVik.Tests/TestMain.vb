@@ -44,7 +44,7 @@ Public Module TestMain
             mNames = names
         End Sub
         Public Overrides Function Match(test As ITest) As Boolean
-            Return test.IsSuite OrElse mNames.Any(Function(n) test.FullName.Contains(n))
+            Return Not test.IsSuite AndAlso mNames.Any(Function(n) test.FullName.Contains(n))
         End Function
         Public Overrides Function AddToXml(parentNode As TNode, recursive As Boolean) As TNode
             Return parentNode
