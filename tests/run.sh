@@ -1,9 +1,15 @@
 #!/usr/bin/env bash
 # Builds the program, its stand-ins and the tests, then runs every test under Mono in Xvfb
 # with a throwaway HOME (My.Settings keeps user.config there). Arguments filter tests by name.
+# Where it may, it runs in a network namespace of its own, so that port 8089 and the stand-ins'
+# ports belong to this run alone.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 dotnet build tests/WelroVik.Tests/WelroVik.Tests.vbproj -nologo -v:q -clp:ErrorsOnly
 export HOME="$(mktemp -d)" MONO_IOMAP=all
 cd tests/WelroVik.Tests/bin/Debug
-xvfb-run -a -s "-screen 0 1280x1024x24" mono WelroVik.Tests.exe "$@"
+run='xvfb-run -a -s "-screen 0 1280x1024x24" mono WelroVik.Tests.exe "$@"'
+if command -v ip >/dev/null && unshare -n ip link set lo up 2>/dev/null; then
+  exec unshare -n bash -c 'ip link set lo up && '"$run" run "$@"
+fi
+eval "exec $run"
