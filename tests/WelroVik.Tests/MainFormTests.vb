@@ -11,4 +11,12 @@ Public Class MainFormTests
         Assert.IsNotNull(AppHarness.OnUi(Function() AppHarness.MainForm.btnReserve.Image))
         Assert.IsTrue(mduExcel.gOtameshiMode)
     End Sub
+
+    <Test>
+    Public Sub Settings_SaveKeepsDefaultsNotYetRead()
+        Dim settings As New My.MySettings()
+        settings.Save()
+        Assert.AreEqual("クリア", settings.clearCell)
+        Assert.AreEqual("wwwroot", settings.wwwroot)
+    End Sub
 End Class
