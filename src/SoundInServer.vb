@@ -110,7 +110,7 @@ Public Class SoundInServer
     End Function
 
     Private Shared Function ResolveLocalPath(relativePath As String) As String
-        Dim basePath As String = Path.GetFullPath(wwwroot).TrimEnd("\"c) & "\"
+        Dim basePath As String = Path.GetFullPath(wwwroot.TrimEnd("\"c) & "\")
         Dim fullPath As String = Path.GetFullPath(wwwroot + relativePath.Replace("/", "\"))
         If Not fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase) Then
             Throw New UnauthorizedAccessException()
@@ -171,6 +171,8 @@ Public Class SoundInServer
         ElseIf body.IndexOf("inpmode_req=") = 0 Then
             If mduEditorCtl.gCmdArg1 = "editor" Or My.Settings.continuous Then
                 modeFlags = modeFlags Or mduExcel.eMODE_FLAG.Continuous
+            Else
+                modeFlags = modeFlags And Not mduExcel.eMODE_FLAG.Continuous
             End If
             Dim inpmode As New InputModes(modeFlags)
             If mduEditorCtl.gCmdArg1 = "editor" Then

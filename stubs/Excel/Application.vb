@@ -1,5 +1,440 @@
+' Stand-in for Microsoft Excel as the program reaches it through COM automation (late-bound
+' "Excel.Application"; stubs/GetObject hands it out). Only the members mduExcel calls exist.
+' The workbook is one UTF-8 text file whose path is in the environment variable
+' WELROVIK_EXCEL_BOOK. It is read when an Application is made (each GetObject) and written back
+' after each change. One entry a line, fields separated by one TAB, # starts a comment:
+'   saved     2026/12/01 10:00:00   last save time (BuiltinDocumentProperties("Last save time"))
+'   window    normal | minimized    read by the user32 stand-in (FindWindow, IsIconic)
+'   sheet     Sheet1                the active sheet's name
+'   protect   0 | 1                 sheet protection (ProtectContents)
+'   active    B5                    the active cell
+'   select    B5:C5                 the selection (optional; default the active cell's merge area)
+'   merge     B5:C5                 one line per merged area
+'   cell      A1  text              as typed: 'text, number, yyyy/mm/dd date, =formula (not calculated)
+'   format    A1  NumberFormatLocal (missing: G/標準)
+'   unlocked  A1                    cells are locked unless listed
+'   shape     name  kind  geometry  weight  rgb  fill  begin-arrowhead  end-arrowhead
+'             kind polyline: geometry x,y x,y ...; kind an AutoShape type (9 oval): left,top,width,height
+'   macro     Name  text            Run returns the text, {0} in it replaced by the argument
+'   ran       Name  argument        appended by Run
+' Columns are 48 points wide and rows 18 points high.
+Imports System.Globalization
 Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
+
 <ComVisible(True), ProgId("Excel.Application")>
 Public Class Application
-    Public ReadOnly Property Name As String = "stand-in"
+    Friend ReadOnly Path As String = Environment.GetEnvironmentVariable("WELROVIK_EXCEL_BOOK")
+    Friend Saved As String, Window As String = "normal", SheetName As String = "Sheet1", Protect As Boolean
+    Friend Active As String = "A1", Sel As String
+    Friend ReadOnly Comments As New List(Of String), Merges As New List(Of String), Ran As New List(Of String)
+    Friend ReadOnly Cells As New SortedDictionary(Of Long, String), Formats As New SortedDictionary(Of Long, String)
+    Friend ReadOnly Unlocked As New SortedSet(Of Long)
+    Friend ReadOnly ShapeList As New List(Of Shape)
+    Friend ReadOnly Macros As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    Friend Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
+
+    Public Sub New()
+        For Each line In IO.File.ReadAllLines(Path)
+            Dim f As String() = line.Split(ControlChars.Tab)
+            Select Case f(0)
+                Case "saved" : Saved = f(1)
+                Case "window" : Window = f(1)
+                Case "sheet" : SheetName = f(1)
+                Case "protect" : Protect = (f(1) = "1")
+                Case "active" : Active = f(1)
+                Case "select" : Sel = f(1)
+                Case "merge" : Merges.Add(f(1))
+                Case "cell" : Cells(ActiveSheet.Range(f(1)).Key) = f(2)
+                Case "format" : Formats(ActiveSheet.Range(f(1)).Key) = f(2)
+                Case "unlocked" : Unlocked.Add(ActiveSheet.Range(f(1)).Key)
+                Case "shape" : ShapeList.Add(New Shape(Me, f))
+                Case "macro" : Macros(f(1)) = f(2)
+                Case "ran" : Ran.Add(line)
+                Case Else : If line.StartsWith("#") Then Comments.Add(line)
+            End Select
+        Next
+    End Sub
+
+    ''' <summary>Writes the workbook back to its file.</summary>
+    Friend Sub Save()
+        Dim o As New List(Of String)(Comments)
+        If Saved IsNot Nothing Then o.Add("saved" & vbTab & Saved)
+        o.Add("window" & vbTab & Window)
+        o.Add("sheet" & vbTab & SheetName)
+        o.Add("protect" & vbTab & If(Protect, "1", "0"))
+        o.Add("active" & vbTab & Active)
+        If Sel IsNot Nothing Then o.Add("select" & vbTab & Sel)
+        o.AddRange(Merges.Select(Function(m) "merge" & vbTab & m))
+        o.AddRange(Cells.Select(Function(c) "cell" & vbTab & Addr(c.Key) & vbTab & c.Value))
+        o.AddRange(Formats.Select(Function(c) "format" & vbTab & Addr(c.Key) & vbTab & c.Value))
+        o.AddRange(Unlocked.Select(Function(k) "unlocked" & vbTab & Addr(k)))
+        o.AddRange(ShapeList.Select(Function(s) "shape" & vbTab & String.Join(vbTab, s.Fields)))
+        o.AddRange(Macros.Select(Function(m) "macro" & vbTab & m.Key & vbTab & m.Value))
+        o.AddRange(Ran)
+        IO.File.WriteAllLines(Path, o)
+    End Sub
+
+    Friend Shared Function Addr(key As Long) As String
+        Dim c As Integer = CInt(key Mod 16384) + 1, s As String = ""
+        Do While c > 0
+            s = ChrW(AscW("A"c) + (c - 1) Mod 26) & s
+            c = (c - 1) \ 26
+        Loop
+        Return s & (key \ 16384).ToString()
+    End Function
+
+    ''' <summary>Excel's answer to a bad address or a macro the book does not hold.</summary>
+    Friend Shared Function Fail(msg As String) As COMException
+        Return New COMException(msg, &H800A03EC)
+    End Function
+
+    Public ReadOnly Property ActiveWorkbook As New Workbook(Me)
+    Public ReadOnly Property ActiveSheet As New Worksheet(Me)
+
+    Public ReadOnly Property ActiveCell As Range
+        Get
+            Return ActiveSheet.Range(Active)
+        End Get
+    End Property
+
+    Public ReadOnly Property Selection As Range
+        Get
+            Return If(Sel Is Nothing, ActiveCell.MergeArea, ActiveSheet.Range(Sel))
+        End Get
+    End Property
+
+    ''' <summary>Runs a macro of the book: records a ran line and returns the macro's text.</summary>
+    Public Function Run(Macro As String, Optional Arg1 As Object = Nothing) As Object
+        If Not Macros.ContainsKey(Macro) Then
+            Throw Fail("Cannot run the macro '" & Macro & "'. The macro may not be available in this workbook or all macros may be disabled.")
+        End If
+        Ran.Add("ran" & vbTab & Macro & vbTab & CStr(Arg1))
+        Save()
+        Return Macros(Macro).Replace("{0}", CStr(Arg1))
+    End Function
+End Class
+
+Public Class Workbook
+    Private ReadOnly mApp As Application
+    Friend Sub New(app As Application)
+        mApp = app
+    End Sub
+    Public ReadOnly Property Name As String
+        Get
+            Return IO.Path.GetFileName(mApp.Path)
+        End Get
+    End Property
+    Public ReadOnly Property FullName As String
+        Get
+            Return IO.Path.GetFullPath(mApp.Path)
+        End Get
+    End Property
+    ''' <summary>Only "Last save time", which a book never saved does not have.</summary>
+    Public Function BuiltinDocumentProperties(name As String) As DocumentProperty
+        If name <> "Last save time" OrElse mApp.Saved Is Nothing Then
+            Throw New COMException("Automation error", &H80004005)
+        End If
+        Return New DocumentProperty With {.Value = Date.ParseExact(mApp.Saved, "yyyy/MM/dd HH:mm:ss", Application.Inv)}
+    End Function
+End Class
+
+Public Class DocumentProperty
+    Public Property Value As Object
+End Class
+
+Public Class Worksheet
+    Private ReadOnly mApp As Application
+    Friend Sub New(app As Application)
+        mApp = app
+    End Sub
+    Public ReadOnly Property Name As String
+        Get
+            Return mApp.SheetName
+        End Get
+    End Property
+    Public ReadOnly Property ProtectContents As Boolean
+        Get
+            Return mApp.Protect
+        End Get
+    End Property
+    Public ReadOnly Property Cells(row As Integer, column As Integer) As Range
+        Get
+            Return New Range(mApp, row, column, row, column)
+        End Get
+    End Property
+    ''' <summary>"B5" or "B5:C6" ($ signs allowed).</summary>
+    Public ReadOnly Property Range(address As String) As Range
+        Get
+            Dim m As Match = Regex.Match(address.Replace("$", "").ToUpper(), "^([A-Z]{1,3})([0-9]+)(?::([A-Z]{1,3})([0-9]+))?$")
+            If Not m.Success Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
+            Dim c1 As Integer = 0, c2 As Integer = 0
+            For Each ch In m.Groups(1).Value
+                c1 = c1 * 26 + AscW(ch) - 64
+            Next
+            For Each ch In m.Groups(3).Value
+                c2 = c2 * 26 + AscW(ch) - 64
+            Next
+            Dim r1 As Integer = CInt(m.Groups(2).Value)
+            If c2 = 0 Then Return New Range(mApp, r1, c1, r1, c1)
+            Return New Range(mApp, r1, c1, CInt(m.Groups(4).Value), c2)
+        End Get
+    End Property
+    Public ReadOnly Property Shapes As Shapes
+        Get
+            Return New Shapes(mApp)
+        End Get
+    End Property
+End Class
+
+''' <summary>A rectangle of cells. Value and the formats work on its top-left cell.</summary>
+Public Class Range
+    Private ReadOnly mApp As Application
+    Friend ReadOnly R1, C1, R2, C2 As Integer
+    Friend Sub New(app As Application, r1 As Integer, c1 As Integer, r2 As Integer, c2 As Integer)
+        If r1 < 1 OrElse c1 < 1 OrElse r2 > 1048576 OrElse c2 > 16384 Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
+        mApp = app : Me.R1 = r1 : Me.C1 = c1 : Me.R2 = r2 : Me.C2 = c2
+    End Sub
+    Friend ReadOnly Property Key As Long
+        Get
+            Return R1 * 16384L + C1 - 1
+        End Get
+    End Property
+    Friend ReadOnly Property Address As String
+        Get
+            Dim a As String = Application.Addr(Key)
+            Return If(R1 = R2 AndAlso C1 = C2, a, a & ":" & Application.Addr(R2 * 16384L + C2 - 1))
+        End Get
+    End Property
+    Public ReadOnly Property Row As Integer
+        Get
+            Return R1
+        End Get
+    End Property
+    Public ReadOnly Property Column As Integer
+        Get
+            Return C1
+        End Get
+    End Property
+    Public ReadOnly Property Rows As RangeCount
+        Get
+            Return New RangeCount(R2 - R1 + 1)
+        End Get
+    End Property
+    Public ReadOnly Property Columns As RangeCount
+        Get
+            Return New RangeCount(C2 - C1 + 1)
+        End Get
+    End Property
+    Public ReadOnly Property Left As Double
+        Get
+            Return (C1 - 1) * 48.0
+        End Get
+    End Property
+    Public ReadOnly Property Top As Double
+        Get
+            Return (R1 - 1) * 18.0
+        End Get
+    End Property
+    Public ReadOnly Property Width As Double
+        Get
+            Return (C2 - C1 + 1) * 48.0
+        End Get
+    End Property
+    Public ReadOnly Property Height As Double
+        Get
+            Return (R2 - R1 + 1) * 18.0
+        End Get
+    End Property
+    Public ReadOnly Property Locked As Boolean
+        Get
+            Return Not mApp.Unlocked.Contains(Key)
+        End Get
+    End Property
+    ''' <summary>"" sets General (G/標準).</summary>
+    Public Property NumberFormatLocal As String
+        Get
+            Return If(mApp.Formats.ContainsKey(Key), mApp.Formats(Key), "G/標準")
+        End Get
+        Set(value As String)
+            If value = "" OrElse value = "G/標準" Then mApp.Formats.Remove(Key) Else mApp.Formats(Key) = value
+            mApp.Save()
+        End Set
+    End Property
+    ''' <summary>The cell as typed, without a leading '.</summary>
+    Public ReadOnly Property Formula As String
+        Get
+            Dim t As String = If(mApp.Cells.ContainsKey(Key), mApp.Cells(Key), "")
+            Return If(t.StartsWith("'"), t.Substring(1), t)
+        End Get
+    End Property
+    ''' <summary>References are not translated to R1C1.</summary>
+    Public ReadOnly Property FormulaR1C1 As String
+        Get
+            Return Formula
+        End Get
+    End Property
+    ''' <summary>
+    ''' Nothing when empty, a String for text (a leading ' or the format @), else a Double or Date
+    ''' when the text reads as one. Setting a number or date stores it as Excel would hold it.
+    ''' </summary>
+    Public Property Value As Object
+        Get
+            If Not mApp.Cells.ContainsKey(Key) Then Return Nothing
+            Dim t As String = mApp.Cells(Key), d As Double, dt As Date
+            If t.StartsWith("'") OrElse NumberFormatLocal = "@" Then Return Formula
+            If Double.TryParse(t, NumberStyles.Float, Application.Inv, d) Then Return d
+            If Date.TryParseExact(t, {"yyyy/M/d", "yyyy/M/d H:mm", "yyyy/M/d H:mm:ss"}, Application.Inv, DateTimeStyles.None, dt) Then Return dt
+            Return t
+        End Get
+        Set(v As Object)
+            Dim t As String = If(TypeOf v Is Date, CDate(v).ToString("yyyy/MM/dd HH:mm:ss", Application.Inv), Convert.ToString(v, Application.Inv))
+            Dim d As Double, dt As Date
+            If t.StartsWith("'") OrElse t.StartsWith("=") OrElse NumberFormatLocal = "@" Then
+            ElseIf Double.TryParse(t, NumberStyles.Float, Application.Inv, d) Then
+                t = d.ToString("R", Application.Inv)
+            ElseIf Date.TryParseExact(t, {"yyyy/M/d", "yyyy/M/d H:mm", "yyyy/M/d H:mm:ss"}, Application.Inv, DateTimeStyles.None, dt) Then
+                t = dt.ToString(If(dt.TimeOfDay = TimeSpan.Zero, "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss"), Application.Inv)
+            End If
+            If t = "" Then mApp.Cells.Remove(Key) Else mApp.Cells(Key) = t
+            mApp.Save()
+        End Set
+    End Property
+    ''' <summary>The merged area holding the top-left cell, else this range.</summary>
+    Public ReadOnly Property MergeArea As Range
+        Get
+            For Each m In mApp.Merges
+                Dim a As Range = mApp.ActiveSheet.Range(m)
+                If a.R1 <= R1 AndAlso R1 <= a.R2 AndAlso a.C1 <= C1 AndAlso C1 <= a.C2 Then Return a
+            Next
+            Return Me
+        End Get
+    End Property
+    ''' <summary>Selects the range (a single cell: its merge area); its top-left becomes active.</summary>
+    Public Sub [Select]()
+        Dim a As Range = If(R1 = R2 AndAlso C1 = C2, MergeArea, Me)
+        mApp.Active = Application.Addr(a.Key)
+        mApp.Sel = a.Address
+        mApp.Save()
+    End Sub
+End Class
+
+''' <summary>Range.Rows and Range.Columns; only Count is used.</summary>
+Public Class RangeCount
+    Public ReadOnly Property Count As Integer
+    Friend Sub New(n As Integer)
+        Count = n
+    End Sub
+End Class
+
+''' <summary>The sheet's shapes. For Each runs over a copy, so a shape may be deleted meanwhile.</summary>
+Public Class Shapes
+    Implements IEnumerable
+    Private ReadOnly mApp As Application
+    Friend Sub New(app As Application)
+        mApp = app
+    End Sub
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Return mApp.ShapeList.ToArray().GetEnumerator()
+    End Function
+    Public Function AddPolyline(points As Single(,)) As Shape
+        Dim xy As New List(Of String)
+        For i As Integer = 0 To points.GetUpperBound(0)
+            xy.Add(Shape.Num(points(i, 0)) & "," & Shape.Num(points(i, 1)))
+        Next
+        Return Add("Freeform", "polyline", String.Join(" ", xy))
+    End Function
+    Public Function AddShape(type As Integer, left As Single, top As Single, width As Single, height As Single) As Shape
+        Return Add(If(type = 9, "Oval", "AutoShape"), type.ToString(), String.Join(",", {left, top, width, height}.Select(AddressOf Shape.Num)))
+    End Function
+    Private Function Add(name As String, kind As String, geometry As String) As Shape
+        ' Excel's defaults: 0.75 pt line in the theme's blue, filled, no arrowheads.
+        Dim s As New Shape(mApp, {"shape", name & " " & (mApp.ShapeList.Count + 1), kind, geometry, "0.75", "12874308", "1", "1", "1"})
+        mApp.ShapeList.Add(s)
+        mApp.Save()
+        Return s
+    End Function
+End Class
+
+''' <summary>A shape; Fields are its file entry after "shape", and every change is saved.</summary>
+Public Class Shape
+    Friend ReadOnly App As Application
+    Friend ReadOnly Fields As String()
+    Friend Sub New(app As Application, f As String())
+        Me.App = app
+        Fields = f.Skip(1).ToArray()
+    End Sub
+    Friend Shared Function Num(v As Single) As String
+        Return v.ToString("0.##", Application.Inv)
+    End Function
+    Friend Sub SetField(i As Integer, v As String)
+        Fields(i) = v
+        App.Save()
+    End Sub
+    Public Property Name As String
+        Get
+            Return Fields(0)
+        End Get
+        Set(v As String)
+            SetField(0, v)
+        End Set
+    End Property
+    Public ReadOnly Property Line As New LineFormat(Me)
+    Public ReadOnly Property Fill As New FillFormat(Me)
+    Public Sub Delete()
+        App.ShapeList.Remove(Me)
+        App.Save()
+    End Sub
+End Class
+
+''' <summary>Shape.Line; mduExcel only sets these, as do the next two classes.</summary>
+Public Class LineFormat
+    Private ReadOnly mShape As Shape
+    Friend Sub New(s As Shape)
+        mShape = s
+    End Sub
+    Public WriteOnly Property Weight As Single
+        Set(v As Single)
+            mShape.SetField(3, Shape.Num(v))
+        End Set
+    End Property
+    Public ReadOnly Property ForeColor As ColorFormat
+        Get
+            Return New ColorFormat(mShape)
+        End Get
+    End Property
+    Public WriteOnly Property BeginArrowheadStyle As Integer
+        Set(v As Integer)
+            mShape.SetField(6, v.ToString())
+        End Set
+    End Property
+    Public WriteOnly Property EndArrowheadStyle As Integer
+        Set(v As Integer)
+            mShape.SetField(7, v.ToString())
+        End Set
+    End Property
+End Class
+
+Public Class ColorFormat
+    Private ReadOnly mShape As Shape
+    Friend Sub New(s As Shape)
+        mShape = s
+    End Sub
+    Public WriteOnly Property RGB As Integer
+        Set(v As Integer)
+            mShape.SetField(4, v.ToString())
+        End Set
+    End Property
+End Class
+
+Public Class FillFormat
+    Private ReadOnly mShape As Shape
+    Friend Sub New(s As Shape)
+        mShape = s
+    End Sub
+    Public WriteOnly Property Visible As Boolean
+        Set(v As Boolean)
+            mShape.SetField(5, If(v, "1", "0"))
+        End Set
+    End Property
 End Class
