@@ -57,6 +57,17 @@ Public Class ExcelTests
         Assert.AreEqual("1234", Entry("cell", "B5"))
         Assert.AreEqual("ABC-12", Say("abc ハイフン 12", mduExcel.eMODE_FLAG.RemoveSpace))
         Assert.AreEqual("ABC-12", Entry("cell", "B5"))
+        ' The user dictionary comes first of all.
+        Dim dic As String = Path.Combine(Application.StartupPath, "UserDic.txt")
+        File.WriteAllText(dic, "えっくすわい" & vbTab & "XY" & vbCrLf)
+        dlgUserDic.LoadDictionary()
+        Try
+            Assert.AreEqual("XY1", Say("えっくすわい1"))
+            Assert.AreEqual("XY1", Entry("cell", "B5"))
+        Finally
+            File.Delete(dic)
+            dlgUserDic.LoadDictionary()
+        End Try
         ' A spoken formula is written as text.
         Assert.AreEqual("'=1", Say("=1"))
         Assert.AreEqual("'=1", Entry("cell", "B5"))
