@@ -10,6 +10,7 @@ export HOME="$(mktemp -d)" MONO_IOMAP=all
 cd tests/WelroVik.Tests/bin/Debug
 run='xvfb-run -a -s "-screen 0 1280x1024x24" mono WelroVik.Tests.exe "$@"'
 if command -v ip >/dev/null && unshare -n ip link set lo up 2>/dev/null; then
-  exec unshare -n bash -c 'ip link set lo up && '"$run" run "$@"
+  # A veth pair gives the PC code a network card, as a PC has, with no way out.
+  exec unshare -n bash -c 'ip link set lo up && { ip link add eth0 type veth peer name eth1 || true; } && '"$run" run "$@"
 fi
 eval "exec $run"

@@ -1,12 +1,12 @@
 Namespace My
     Partial Friend NotInheritable Class MySettings
         ''' <summary>
-        ''' Mono's settings provider keeps on Save only the values read so far and reads the others
-        ''' back as empty; reading each once here keeps their defaults.
+        ''' Mono's settings provider writes a value still at its default as empty, also after
+        ''' Upgrade or Reload; setting each to its own value just before a Save keeps it.
         ''' </summary>
-        Public Sub New()
+        Private Sub MySettings_SettingsSaving(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
             For Each p As System.Configuration.SettingsProperty In Me.Properties
-                Dim value As Object = Me(p.Name)
+                Me(p.Name) = Me(p.Name)
             Next
         End Sub
     End Class

@@ -13,10 +13,11 @@ Public Class MainFormTests
     End Sub
 
     <Test>
-    Public Sub Settings_SaveKeepsDefaultsNotYetRead()
+    Public Sub Settings_SaveKeepsDefaults()
         Dim settings As New My.MySettings()
         settings.Save()
         Assert.AreEqual("クリア", settings.clearCell)
+        settings = New My.MySettings()
         Assert.AreEqual("wwwroot", settings.wwwroot)
     End Sub
 End Class
