@@ -63,6 +63,7 @@ Public Class frmMain
         If (sts And eStatus.Permission) = eStatus.Permission Then
             If Not (ret = eAUTHORIZ.Licen) Then
                 ClearSettingsAndLicense()
+                sts = SettingsStatus
             End If
         End If
         lblStatus.Text = LicenceStsString(ret)
