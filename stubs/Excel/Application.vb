@@ -25,68 +25,90 @@ Imports System.Text.RegularExpressions
 <ComVisible(True), ProgId("Excel.Application")>
 Public Class Application
     Friend ReadOnly Path As String = Environment.GetEnvironmentVariable("WELROVIK_EXCEL_BOOK")
-    Friend Saved As String, Window As String = "normal", SheetName As String = "Sheet1", Protect As Boolean
-    Friend Active As String = "A1", Sel As String
-    Friend ReadOnly Comments As New List(Of String), Merges As New List(Of String), Ran As New List(Of String)
-    Friend ReadOnly Cells As New SortedDictionary(Of Long, String), Formats As New SortedDictionary(Of Long, String)
+    Friend Saved As String
+    Friend Window As String = "normal"
+    Friend SheetName As String = "Sheet1"
+    Friend Protect As Boolean
+    Friend Active As String = "A1"
+    Friend Sel As String
+    Friend ReadOnly Comments As New List(Of String)
+    Friend ReadOnly Merges As New List(Of String)
+    Friend ReadOnly Ran As New List(Of String)
+    Friend ReadOnly Cells As New SortedDictionary(Of Long, String)
+    Friend ReadOnly Formats As New SortedDictionary(Of Long, String)
     Friend ReadOnly Unlocked As New SortedSet(Of Long)
     Friend ReadOnly ShapeList As New List(Of Shape)
     Friend ReadOnly Macros As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Friend Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
 
     Public Sub New()
-        For Each line In IO.File.ReadAllLines(Path)
-            Dim f As String() = line.Split(ControlChars.Tab)
-            Select Case f(0)
-                Case "saved" : Saved = f(1)
-                Case "window" : Window = f(1)
-                Case "sheet" : SheetName = f(1)
-                Case "protect" : Protect = (f(1) = "1")
-                Case "active" : Active = f(1)
-                Case "select" : Sel = f(1)
-                Case "merge" : Merges.Add(f(1))
-                Case "cell" : Cells(ActiveSheet.Range(f(1)).Key) = f(2)
-                Case "format" : Formats(ActiveSheet.Range(f(1)).Key) = f(2)
-                Case "unlocked" : Unlocked.Add(ActiveSheet.Range(f(1)).Key)
-                Case "shape" : ShapeList.Add(New Shape(Me, f))
-                Case "macro" : Macros(f(1)) = f(2)
-                Case "ran" : Ran.Add(line)
-                Case Else : If line.StartsWith("#") Then Comments.Add(line)
+        For Each sLine As String In IO.File.ReadAllLines(Path)
+            Dim aryField As String() = sLine.Split(ControlChars.Tab)
+            Select Case aryField(0)
+                Case "saved"
+                    Saved = aryField(1)
+                Case "window"
+                    Window = aryField(1)
+                Case "sheet"
+                    SheetName = aryField(1)
+                Case "protect"
+                    Protect = (aryField(1) = "1")
+                Case "active"
+                    Active = aryField(1)
+                Case "select"
+                    Sel = aryField(1)
+                Case "merge"
+                    Merges.Add(aryField(1))
+                Case "cell"
+                    Cells(ActiveSheet.Range(aryField(1)).Key) = aryField(2)
+                Case "format"
+                    Formats(ActiveSheet.Range(aryField(1)).Key) = aryField(2)
+                Case "unlocked"
+                    Unlocked.Add(ActiveSheet.Range(aryField(1)).Key)
+                Case "shape"
+                    ShapeList.Add(New Shape(Me, aryField))
+                Case "macro"
+                    Macros(aryField(1)) = aryField(2)
+                Case "ran"
+                    Ran.Add(sLine)
+                Case Else
+                    If sLine.StartsWith("#") Then Comments.Add(sLine)
             End Select
         Next
     End Sub
 
     ''' <summary>Writes the workbook back to its file.</summary>
     Friend Sub Save()
-        Dim o As New List(Of String)(Comments)
-        If Saved IsNot Nothing Then o.Add("saved" & vbTab & Saved)
-        o.Add("window" & vbTab & Window)
-        o.Add("sheet" & vbTab & SheetName)
-        o.Add("protect" & vbTab & If(Protect, "1", "0"))
-        o.Add("active" & vbTab & Active)
-        If Sel IsNot Nothing Then o.Add("select" & vbTab & Sel)
-        o.AddRange(Merges.Select(Function(m) "merge" & vbTab & m))
-        o.AddRange(Cells.Select(Function(c) "cell" & vbTab & Addr(c.Key) & vbTab & c.Value))
-        o.AddRange(Formats.Select(Function(c) "format" & vbTab & Addr(c.Key) & vbTab & c.Value))
-        o.AddRange(Unlocked.Select(Function(k) "unlocked" & vbTab & Addr(k)))
-        o.AddRange(ShapeList.Select(Function(s) "shape" & vbTab & String.Join(vbTab, s.Fields)))
-        o.AddRange(Macros.Select(Function(m) "macro" & vbTab & m.Key & vbTab & m.Value))
-        o.AddRange(Ran)
-        IO.File.WriteAllLines(Path, o)
+        Dim lstOut As New List(Of String)(Comments)
+        If Saved IsNot Nothing Then lstOut.Add("saved" & vbTab & Saved)
+        lstOut.Add("window" & vbTab & Window)
+        lstOut.Add("sheet" & vbTab & SheetName)
+        lstOut.Add("protect" & vbTab & If(Protect, "1", "0"))
+        lstOut.Add("active" & vbTab & Active)
+        If Sel IsNot Nothing Then lstOut.Add("select" & vbTab & Sel)
+        lstOut.AddRange(Merges.Select(Function(sMerge) "merge" & vbTab & sMerge))
+        lstOut.AddRange(Cells.Select(Function(kvCell) "cell" & vbTab & Addr(kvCell.Key) & vbTab & kvCell.Value))
+        lstOut.AddRange(Formats.Select(Function(kvFormat) "format" & vbTab & Addr(kvFormat.Key) & vbTab & kvFormat.Value))
+        lstOut.AddRange(Unlocked.Select(Function(lKey) "unlocked" & vbTab & Addr(lKey)))
+        lstOut.AddRange(ShapeList.Select(Function(objShape) "shape" & vbTab & String.Join(vbTab, objShape.Fields)))
+        lstOut.AddRange(Macros.Select(Function(kvMacro) "macro" & vbTab & kvMacro.Key & vbTab & kvMacro.Value))
+        lstOut.AddRange(Ran)
+        IO.File.WriteAllLines(Path, lstOut)
     End Sub
 
-    Friend Shared Function Addr(key As Long) As String
-        Dim c As Integer = CInt(key Mod 16384) + 1, s As String = ""
-        Do While c > 0
-            s = ChrW(AscW("A"c) + (c - 1) Mod 26) & s
-            c = (c - 1) \ 26
+    Friend Shared Function Addr(lKey As Long) As String
+        Dim iCol As Integer = CInt(lKey Mod 16384) + 1
+        Dim sCol As String = ""
+        Do While iCol > 0
+            sCol = ChrW(AscW("A"c) + (iCol - 1) Mod 26) & sCol
+            iCol = (iCol - 1) \ 26
         Loop
-        Return s & (key \ 16384).ToString()
+        Return sCol & (lKey \ 16384).ToString()
     End Function
 
     ''' <summary>Excel's answer to a bad address or a macro the book does not hold.</summary>
-    Friend Shared Function Fail(msg As String) As COMException
-        Return New COMException(msg, &H800A03EC)
+    Friend Shared Function Fail(sMsg As String) As COMException
+        Return New COMException(sMsg, &H800A03EC)
     End Function
 
     Public ReadOnly Property ActiveWorkbook As New Workbook(Me)
@@ -166,18 +188,19 @@ Public Class Worksheet
     ''' <summary>"B5" or "B5:C6" ($ signs allowed).</summary>
     Public ReadOnly Property Range(address As String) As Range
         Get
-            Dim m As Match = Regex.Match(address.Replace("$", "").ToUpper(), "^([A-Z]{1,3})([0-9]+)(?::([A-Z]{1,3})([0-9]+))?$")
-            If Not m.Success Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
-            Dim c1 As Integer = 0, c2 As Integer = 0
-            For Each ch In m.Groups(1).Value
-                c1 = c1 * 26 + AscW(ch) - 64
+            Dim objMatch As Match = Regex.Match(address.Replace("$", "").ToUpper(), "^([A-Z]{1,3})([0-9]+)(?::([A-Z]{1,3})([0-9]+))?$")
+            If Not objMatch.Success Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
+            Dim iCol1 As Integer = 0
+            Dim iCol2 As Integer = 0
+            For Each chLetter As Char In objMatch.Groups(1).Value
+                iCol1 = iCol1 * 26 + AscW(chLetter) - 64
             Next
-            For Each ch In m.Groups(3).Value
-                c2 = c2 * 26 + AscW(ch) - 64
+            For Each chLetter As Char In objMatch.Groups(3).Value
+                iCol2 = iCol2 * 26 + AscW(chLetter) - 64
             Next
-            Dim r1 As Integer = CInt(m.Groups(2).Value)
-            If c2 = 0 Then Return New Range(mApp, r1, c1, r1, c1)
-            Return New Range(mApp, r1, c1, CInt(m.Groups(4).Value), c2)
+            Dim iRow1 As Integer = CInt(objMatch.Groups(2).Value)
+            If iCol2 = 0 Then Return New Range(mApp, iRow1, iCol1, iRow1, iCol1)
+            Return New Range(mApp, iRow1, iCol1, CInt(objMatch.Groups(4).Value), iCol2)
         End Get
     End Property
     Public ReadOnly Property Shapes As Shapes
@@ -190,10 +213,17 @@ End Class
 ''' <summary>A rectangle of cells. Value and the formats work on its top-left cell.</summary>
 Public Class Range
     Private ReadOnly mApp As Application
-    Friend ReadOnly R1, C1, R2, C2 As Integer
-    Friend Sub New(app As Application, r1 As Integer, c1 As Integer, r2 As Integer, c2 As Integer)
-        If r1 < 1 OrElse c1 < 1 OrElse r2 > 1048576 OrElse c2 > 16384 Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
-        mApp = app : Me.R1 = r1 : Me.C1 = c1 : Me.R2 = r2 : Me.C2 = c2
+    Friend ReadOnly R1 As Integer
+    Friend ReadOnly C1 As Integer
+    Friend ReadOnly R2 As Integer
+    Friend ReadOnly C2 As Integer
+    Friend Sub New(app As Application, iRow1 As Integer, iCol1 As Integer, iRow2 As Integer, iCol2 As Integer)
+        If iRow1 < 1 OrElse iCol1 < 1 OrElse iRow2 > 1048576 OrElse iCol2 > 16384 Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
+        mApp = app
+        R1 = iRow1
+        C1 = iCol1
+        R2 = iRow2
+        C2 = iCol2
     End Sub
     Friend ReadOnly Property Key As Long
         Get
@@ -202,8 +232,8 @@ Public Class Range
     End Property
     Friend ReadOnly Property Address As String
         Get
-            Dim a As String = Application.Addr(Key)
-            Return If(R1 = R2 AndAlso C1 = C2, a, a & ":" & Application.Addr(R2 * 16384L + C2 - 1))
+            Dim sAddr As String = Application.Addr(Key)
+            Return If(R1 = R2 AndAlso C1 = C2, sAddr, sAddr & ":" & Application.Addr(R2 * 16384L + C2 - 1))
         End Get
     End Property
     Public ReadOnly Property Row As Integer
@@ -264,8 +294,8 @@ Public Class Range
     ''' <summary>The cell as typed, without a leading '.</summary>
     Public ReadOnly Property Formula As String
         Get
-            Dim t As String = If(mApp.Cells.ContainsKey(Key), mApp.Cells(Key), "")
-            Return If(t.StartsWith("'"), t.Substring(1), t)
+            Dim sText As String = If(mApp.Cells.ContainsKey(Key), mApp.Cells(Key), "")
+            Return If(sText.StartsWith("'"), sText.Substring(1), sText)
         End Get
     End Property
     ''' <summary>References are not translated to R1C1.</summary>
@@ -281,40 +311,43 @@ Public Class Range
     Public Property Value As Object
         Get
             If Not mApp.Cells.ContainsKey(Key) Then Return Nothing
-            Dim t As String = mApp.Cells(Key), d As Double, dt As Date
-            If t.StartsWith("'") OrElse NumberFormatLocal = "@" Then Return Formula
-            If Double.TryParse(t, NumberStyles.Float, Application.Inv, d) Then Return d
-            If Date.TryParseExact(t, {"yyyy/M/d", "yyyy/M/d H:mm", "yyyy/M/d H:mm:ss"}, Application.Inv, DateTimeStyles.None, dt) Then Return dt
-            Return t
+            Dim sText As String = mApp.Cells(Key)
+            Dim dValue As Double
+            Dim dtValue As Date
+            If sText.StartsWith("'") OrElse NumberFormatLocal = "@" Then Return Formula
+            If Double.TryParse(sText, NumberStyles.Float, Application.Inv, dValue) Then Return dValue
+            If Date.TryParseExact(sText, {"yyyy/M/d", "yyyy/M/d H:mm", "yyyy/M/d H:mm:ss"}, Application.Inv, DateTimeStyles.None, dtValue) Then Return dtValue
+            Return sText
         End Get
-        Set(v As Object)
-            Dim t As String = If(TypeOf v Is Date, CDate(v).ToString("yyyy/MM/dd HH:mm:ss", Application.Inv), Convert.ToString(v, Application.Inv))
-            Dim d As Double, dt As Date
-            If t.StartsWith("'") OrElse t.StartsWith("=") OrElse NumberFormatLocal = "@" Then
-            ElseIf Double.TryParse(t, NumberStyles.Float, Application.Inv, d) Then
-                t = d.ToString("R", Application.Inv)
-            ElseIf Date.TryParseExact(t, {"yyyy/M/d", "yyyy/M/d H:mm", "yyyy/M/d H:mm:ss"}, Application.Inv, DateTimeStyles.None, dt) Then
-                t = dt.ToString(If(dt.TimeOfDay = TimeSpan.Zero, "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss"), Application.Inv)
+        Set(value As Object)
+            Dim sText As String = If(TypeOf value Is Date, CDate(value).ToString("yyyy/MM/dd HH:mm:ss", Application.Inv), Convert.ToString(value, Application.Inv))
+            Dim dValue As Double
+            Dim dtValue As Date
+            If sText.StartsWith("'") OrElse sText.StartsWith("=") OrElse NumberFormatLocal = "@" Then
+            ElseIf Double.TryParse(sText, NumberStyles.Float, Application.Inv, dValue) Then
+                sText = dValue.ToString("R", Application.Inv)
+            ElseIf Date.TryParseExact(sText, {"yyyy/M/d", "yyyy/M/d H:mm", "yyyy/M/d H:mm:ss"}, Application.Inv, DateTimeStyles.None, dtValue) Then
+                sText = dtValue.ToString(If(dtValue.TimeOfDay = TimeSpan.Zero, "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss"), Application.Inv)
             End If
-            If t = "" Then mApp.Cells.Remove(Key) Else mApp.Cells(Key) = t
+            If sText = "" Then mApp.Cells.Remove(Key) Else mApp.Cells(Key) = sText
             mApp.Save()
         End Set
     End Property
     ''' <summary>The merged area holding the top-left cell, else this range.</summary>
     Public ReadOnly Property MergeArea As Range
         Get
-            For Each m In mApp.Merges
-                Dim a As Range = mApp.ActiveSheet.Range(m)
-                If a.R1 <= R1 AndAlso R1 <= a.R2 AndAlso a.C1 <= C1 AndAlso C1 <= a.C2 Then Return a
+            For Each sMerge As String In mApp.Merges
+                Dim objArea As Range = mApp.ActiveSheet.Range(sMerge)
+                If objArea.R1 <= R1 AndAlso R1 <= objArea.R2 AndAlso objArea.C1 <= C1 AndAlso C1 <= objArea.C2 Then Return objArea
             Next
             Return Me
         End Get
     End Property
     ''' <summary>Selects the range (a single cell: its merge area); its top-left becomes active.</summary>
     Public Sub [Select]()
-        Dim a As Range = If(R1 = R2 AndAlso C1 = C2, MergeArea, Me)
-        mApp.Active = Application.Addr(a.Key)
-        mApp.Sel = a.Address
+        Dim objRng As Range = If(R1 = R2 AndAlso C1 = C2, MergeArea, Me)
+        mApp.Active = Application.Addr(objRng.Key)
+        mApp.Sel = objRng.Address
         mApp.Save()
     End Sub
 End Class
@@ -322,8 +355,8 @@ End Class
 ''' <summary>Range.Rows and Range.Columns; only Count is used.</summary>
 Public Class RangeCount
     Public ReadOnly Property Count As Integer
-    Friend Sub New(n As Integer)
-        Count = n
+    Friend Sub New(iCount As Integer)
+        Count = iCount
     End Sub
 End Class
 
@@ -338,21 +371,21 @@ Public Class Shapes
         Return mApp.ShapeList.ToArray().GetEnumerator()
     End Function
     Public Function AddPolyline(points As Single(,)) As Shape
-        Dim xy As New List(Of String)
-        For i As Integer = 0 To points.GetUpperBound(0)
-            xy.Add(Shape.Num(points(i, 0)) & "," & Shape.Num(points(i, 1)))
+        Dim lstPoint As New List(Of String)
+        For iPoint As Integer = 0 To points.GetUpperBound(0)
+            lstPoint.Add(Shape.Num(points(iPoint, 0)) & "," & Shape.Num(points(iPoint, 1)))
         Next
-        Return Add("Freeform", "polyline", String.Join(" ", xy))
+        Return Add("Freeform", "polyline", String.Join(" ", lstPoint))
     End Function
     Public Function AddShape(type As Integer, left As Single, top As Single, width As Single, height As Single) As Shape
         Return Add(If(type = 9, "Oval", "AutoShape"), type.ToString(), String.Join(",", {left, top, width, height}.Select(AddressOf Shape.Num)))
     End Function
     Private Function Add(name As String, kind As String, geometry As String) As Shape
         ' Excel's defaults: 0.75 pt line in the theme's blue, filled, no arrowheads.
-        Dim s As New Shape(mApp, {"shape", name & " " & (mApp.ShapeList.Count + 1), kind, geometry, "0.75", "12874308", "1", "1", "1"})
-        mApp.ShapeList.Add(s)
+        Dim objShape As New Shape(mApp, {"shape", name & " " & (mApp.ShapeList.Count + 1), kind, geometry, "0.75", "12874308", "1", "1", "1"})
+        mApp.ShapeList.Add(objShape)
         mApp.Save()
-        Return s
+        Return objShape
     End Function
 End Class
 
@@ -360,23 +393,23 @@ End Class
 Public Class Shape
     Friend ReadOnly App As Application
     Friend ReadOnly Fields As String()
-    Friend Sub New(app As Application, f As String())
+    Friend Sub New(app As Application, aryField As String())
         Me.App = app
-        Fields = f.Skip(1).ToArray()
+        Fields = aryField.Skip(1).ToArray()
     End Sub
-    Friend Shared Function Num(v As Single) As String
-        Return v.ToString("0.##", Application.Inv)
+    Friend Shared Function Num(sngValue As Single) As String
+        Return sngValue.ToString("0.##", Application.Inv)
     End Function
-    Friend Sub SetField(i As Integer, v As String)
-        Fields(i) = v
+    Friend Sub SetField(iField As Integer, sValue As String)
+        Fields(iField) = sValue
         App.Save()
     End Sub
     Public Property Name As String
         Get
             Return Fields(0)
         End Get
-        Set(v As String)
-            SetField(0, v)
+        Set(value As String)
+            SetField(0, value)
         End Set
     End Property
     Public ReadOnly Property Line As New LineFormat(Me)
@@ -390,12 +423,12 @@ End Class
 ''' <summary>Shape.Line; mduExcel only sets these, as do the next two classes.</summary>
 Public Class LineFormat
     Private ReadOnly mShape As Shape
-    Friend Sub New(s As Shape)
-        mShape = s
+    Friend Sub New(objShape As Shape)
+        mShape = objShape
     End Sub
     Public WriteOnly Property Weight As Single
-        Set(v As Single)
-            mShape.SetField(3, Shape.Num(v))
+        Set(value As Single)
+            mShape.SetField(3, Shape.Num(value))
         End Set
     End Property
     Public ReadOnly Property ForeColor As ColorFormat
@@ -404,37 +437,37 @@ Public Class LineFormat
         End Get
     End Property
     Public WriteOnly Property BeginArrowheadStyle As Integer
-        Set(v As Integer)
-            mShape.SetField(6, v.ToString())
+        Set(value As Integer)
+            mShape.SetField(6, value.ToString())
         End Set
     End Property
     Public WriteOnly Property EndArrowheadStyle As Integer
-        Set(v As Integer)
-            mShape.SetField(7, v.ToString())
+        Set(value As Integer)
+            mShape.SetField(7, value.ToString())
         End Set
     End Property
 End Class
 
 Public Class ColorFormat
     Private ReadOnly mShape As Shape
-    Friend Sub New(s As Shape)
-        mShape = s
+    Friend Sub New(objShape As Shape)
+        mShape = objShape
     End Sub
     Public WriteOnly Property RGB As Integer
-        Set(v As Integer)
-            mShape.SetField(4, v.ToString())
+        Set(value As Integer)
+            mShape.SetField(4, value.ToString())
         End Set
     End Property
 End Class
 
 Public Class FillFormat
     Private ReadOnly mShape As Shape
-    Friend Sub New(s As Shape)
-        mShape = s
+    Friend Sub New(objShape As Shape)
+        mShape = objShape
     End Sub
     Public WriteOnly Property Visible As Boolean
-        Set(v As Boolean)
-            mShape.SetField(5, If(v, "1", "0"))
+        Set(value As Boolean)
+            mShape.SetField(5, If(value, "1", "0"))
         End Set
     End Property
 End Class

@@ -23,22 +23,24 @@ Namespace System.Management
 
         Public Function [Get]() As List(Of ManagementObject)
             Select Case mClass.ToLowerInvariant()
-                Case "win32_processor" : Return Processors()
+                Case "win32_processor"
+                    Return Processors()
                 Case "win32_baseboard"
-                    Dim dmi = "/sys/class/dmi/id/"
+                    Dim sDmiDir As String = "/sys/class/dmi/id/"
                     Return New List(Of ManagementObject) From {New ManagementObject(
-                        "Manufacturer", Read(dmi & "board_vendor"), "Product", Read(dmi & "board_name"),
-                        "Version", Read(dmi & "board_version"), "SerialNumber", Read(dmi & "board_serial"))}
-                Case "win32_logicaldisktopartition" : Return RootPartition()
+                        "Manufacturer", Read(sDmiDir & "board_vendor"), "Product", Read(sDmiDir & "board_name"),
+                        "Version", Read(sDmiDir & "board_version"), "SerialNumber", Read(sDmiDir & "board_serial"))}
+                Case "win32_logicaldisktopartition"
+                    Return RootPartition()
                 Case "win32_physicalmedia"
-                    Dim list As New List(Of ManagementObject)
-                    Dim disks = PhysicalDisks()
-                    For n = 0 To disks.Count - 1
-                        Dim serial = Read(disks(n) & "/serial")
-                        If serial = "" Then serial = Read(disks(n) & "/device/serial")
-                        list.Add(New ManagementObject("Tag", "\\.\PHYSICALDRIVE" & n, "SerialNumber", serial))
+                    Dim lstOut As New List(Of ManagementObject)
+                    Dim lstDisk As List(Of String) = PhysicalDisks()
+                    For iDisk As Integer = 0 To lstDisk.Count - 1
+                        Dim sSerial As String = Read(lstDisk(iDisk) & "/serial")
+                        If sSerial = "" Then sSerial = Read(lstDisk(iDisk) & "/device/serial")
+                        lstOut.Add(New ManagementObject("Tag", "\\.\PHYSICALDRIVE" & iDisk, "SerialNumber", sSerial))
                     Next
-                    Return list
+                    Return lstOut
             End Select
             Throw New NotImplementedException("WMI class " & mClass)
         End Function
@@ -48,43 +50,43 @@ Namespace System.Management
 
         ''' <summary>One instance per processor package; the values of its first logical processor.</summary>
         Private Shared Function Processors() As List(Of ManagementObject)
-            Dim list As New List(Of ManagementObject)
-            Dim cpuinfo = File.ReadAllText("/proc/cpuinfo").Split({vbLf & vbLf}, StringSplitOptions.RemoveEmptyEntries)
-            Dim cpus = Directory.GetDirectories("/sys/devices/system/cpu", "cpu*").Where(Function(d) Regex.IsMatch(d, "cpu\d+$")).
-                OrderBy(Function(d) CInt(d.Substring(d.LastIndexOf("cpu") + 3))).ToList()
-            For Each pkg In cpus.GroupBy(Function(d) Read(d & "/topology/physical_package_id"))
-                Dim first = pkg.First()
-                Dim no = CInt(first.Substring(first.LastIndexOf("cpu") + 3))
-                Dim block = If(cpuinfo.FirstOrDefault(Function(b) Field(b, "processor") = CStr(no)), "")
-                Dim mhz = Read(first & "/cpufreq/cpuinfo_max_freq")
-                mhz = If(mhz <> "", CStr(CLng(mhz) \ 1000), CStr(CLng(Val(Field(block, "cpu MHz")))))
-                Dim cores = pkg.Select(Function(d) Read(d & "/topology/core_id")).Distinct().Count()
-                list.Add(New ManagementObject("Family", Field(block, "cpu family"), "MaxClockSpeed", mhz, "NumberOfCores", cores))
+            Dim lstOut As New List(Of ManagementObject)
+            Dim aryBlock As String() = File.ReadAllText("/proc/cpuinfo").Split({vbLf & vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            Dim lstCpuDir As List(Of String) = Directory.GetDirectories("/sys/devices/system/cpu", "cpu*").Where(Function(sDir) Regex.IsMatch(sDir, "cpu\d+$")).
+                OrderBy(Function(sDir) CInt(sDir.Substring(sDir.LastIndexOf("cpu") + 3))).ToList()
+            For Each grpPackage As IGrouping(Of String, String) In lstCpuDir.GroupBy(Function(sDir) Read(sDir & "/topology/physical_package_id"))
+                Dim sFirstDir As String = grpPackage.First()
+                Dim iCpuNo As Integer = CInt(sFirstDir.Substring(sFirstDir.LastIndexOf("cpu") + 3))
+                Dim sBlock As String = If(aryBlock.FirstOrDefault(Function(sEntry) Field(sEntry, "processor") = CStr(iCpuNo)), "")
+                Dim sMhz As String = Read(sFirstDir & "/cpufreq/cpuinfo_max_freq")
+                sMhz = If(sMhz <> "", CStr(CLng(sMhz) \ 1000), CStr(CLng(Val(Field(sBlock, "cpu MHz")))))
+                Dim iCores As Integer = grpPackage.Select(Function(sDir) Read(sDir & "/topology/core_id")).Distinct().Count()
+                lstOut.Add(New ManagementObject("Family", Field(sBlock, "cpu family"), "MaxClockSpeed", sMhz, "NumberOfCores", iCores))
             Next
-            Return list
+            Return lstOut
         End Function
 
         ''' <summary>The partition (or whole disk) mounted on / as drive C:, in WMI's reference layout.</summary>
         Private Shared Function RootPartition() As List(Of ManagementObject)
-            Dim list As New List(Of ManagementObject)
-            Dim root = File.ReadAllLines("/proc/self/mountinfo").Select(Function(l) l.Split(" "c)).Last(Function(f) f(4) = "/")(2)
-            Dim disks = PhysicalDisks()
-            For n = 0 To disks.Count - 1
+            Dim lstOut As New List(Of ManagementObject)
+            Dim sRootDev As String = File.ReadAllLines("/proc/self/mountinfo").Select(Function(sLine) sLine.Split(" "c)).Last(Function(aryField) aryField(4) = "/")(2)
+            Dim lstDisk As List(Of String) = PhysicalDisks()
+            For iDisk As Integer = 0 To lstDisk.Count - 1
                 ' The whole disk counts as partition #0; a partition is numbered from 0 as Windows does.
-                Dim part = If(Read(disks(n) & "/dev") = root, 0, -1)
-                For Each p In Directory.GetDirectories(disks(n)).Where(Function(d) Read(d & "/dev") = root AndAlso File.Exists(d & "/partition"))
-                    part = CInt(Read(p & "/partition")) - 1
+                Dim iPart As Integer = If(Read(lstDisk(iDisk) & "/dev") = sRootDev, 0, -1)
+                For Each sPartDir As String In Directory.GetDirectories(lstDisk(iDisk)).Where(Function(sDir) Read(sDir & "/dev") = sRootDev AndAlso File.Exists(sDir & "/partition"))
+                    iPart = CInt(Read(sPartDir & "/partition")) - 1
                 Next
-                If part < 0 Then Continue For
-                list.Add(New ManagementObject(
-                    "Antecedent", String.Format("\\{0}\root\cimv2:Win32_DiskPartition.DeviceID=""Disk #{1}, Partition #{2}""", Environment.MachineName, n, part),
+                If iPart < 0 Then Continue For
+                lstOut.Add(New ManagementObject(
+                    "Antecedent", String.Format("\\{0}\root\cimv2:Win32_DiskPartition.DeviceID=""Disk #{1}, Partition #{2}""", Environment.MachineName, iDisk, iPart),
                     "Dependent", String.Format("\\{0}\root\cimv2:Win32_LogicalDisk.DeviceID=""C:""", Environment.MachineName)))
             Next
-            Return list
+            Return lstOut
         End Function
 
         Private Shared Function PhysicalDisks() As List(Of String)
-            Return Directory.GetDirectories("/sys/block").Where(Function(d) Directory.Exists(d & "/device")).OrderBy(Function(d) d, StringComparer.Ordinal).ToList()
+            Return Directory.GetDirectories("/sys/block").Where(Function(sDir) Directory.Exists(sDir & "/device")).OrderBy(Function(sDir) sDir, StringComparer.Ordinal).ToList()
         End Function
 
         Private Shared Function Field(block As String, name As String) As String
@@ -104,8 +106,8 @@ Namespace System.Management
         Private ReadOnly mProps As New Dictionary(Of String, Object)
 
         Friend Sub New(ParamArray nameValues As Object())
-            For i = 0 To nameValues.Length - 1 Step 2
-                mProps(CStr(nameValues(i))) = nameValues(i + 1)
+            For iPair As Integer = 0 To nameValues.Length - 1 Step 2
+                mProps(CStr(nameValues(iPair))) = nameValues(iPair + 1)
             Next
         End Sub
 
