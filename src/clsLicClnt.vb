@@ -18,10 +18,10 @@ Public Class clsLicClnt
         mFrm = frm
     End Sub
 
-    ''' <summary>新しい状態をメイン画面のスレッドで stsChanged へ渡す</summary>
+    ''' <summary>新しい状態をメイン画面のスレッドで stsChanged へ渡す（呼び出し元の処理が終わってから）</summary>
     Public Shared Sub NotifyStatus(sts As eStatus)
         If stsChanged Is Nothing OrElse mFrm Is Nothing Then Return
-        mFrm.Invoke(stsChanged, sts)
+        mFrm.BeginInvoke(stsChanged, sts)
     End Sub
 
     ''' <summary>お知らせ（1行ずつ "NNNN 本文"）を取得し、新しいものをメッセージ欄へ出す</summary>
@@ -44,6 +44,13 @@ Public Class clsLicClnt
         Try
             Dim res = Await Request("status")
             SettingsStatus = CType(CInt(res.users(0).status), eStatus)
+            ' 購入申込の後なら、BuyRequest と同じく利用者番号と振込口座も保存する
+            If Not String.IsNullOrEmpty(res.seri_id) Then
+                SettingsSerId = res.seri_id
+            End If
+            If Not String.IsNullOrEmpty(res.users(0).koza_bango) Then
+                My.Settings.KozaBango = res.users(0).koza_bango
+            End If
             My.Settings.Save()
             NotifyStatus(SettingsStatus)
             Return True

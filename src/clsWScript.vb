@@ -56,7 +56,7 @@ Public Class clsWScript
         mErrStr = ""
         Dim filePath = Path.GetFullPath(Application.StartupPath & "\" & wshFile)
         Dim psi As New ProcessStartInfo("CScript.exe")
-        psi.Arguments = filePath              ' 引数
+        psi.Arguments = """" & filePath & """"  ' 引数（空白を含むパスのため引用符で囲む）
 
         ' 標準出力を得る設定
         psi.RedirectStandardOutput = True

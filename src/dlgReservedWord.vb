@@ -79,6 +79,9 @@ Public Class dlgReservedWord
         ' Set before any item is added, so MeasureItem runs for each row and DrawItem does all the
         ' painting.
         ListBox1.DrawMode = DrawMode.OwnerDrawVariable
+        ' Mono sizes the scroll range by ItemHeight, not by the measured rows, so it is given their
+        ' height too; otherwise the last rows can't be scrolled into view.
+        ListBox1.ItemHeight = CInt(ListBox1.Font.Height * 12 / 10)
         For Each item In mWords
             ListBox1.Items.Add(item)
         Next

@@ -63,7 +63,6 @@ Public Class frmMain
         If (sts And eStatus.Permission) = eStatus.Permission Then
             If Not (ret = eAUTHORIZ.Licen) Then
                 ClearSettingsAndLicense()
-                sts = SettingsStatus
             End If
         End If
         lblStatus.Text = LicenceStsString(ret)
@@ -118,7 +117,7 @@ Public Class frmMain
                 btnBuy.Visible = True
             End If
         End If
-        If sts >= eStatus.BuyReq Then
+        If sts >= eStatus.Payment Then
             txtUserId.Text = GetSettingsSerId9()
             lblUserId.Visible = True
             txtUserId.Visible = True

@@ -782,7 +782,7 @@ Module mduExcel
             If nFormat.IndexOf("[$-") < 0 AndAlso nFormat.IndexOf(";@") < 0 Then
                 step_ = 3
                 If nFormat.IndexOf("0_") >= 0 OrElse
-                    nFormat.IndexOf("0.0") > 0 OrElse
+                    nFormat.IndexOf("0.0") >= 0 OrElse
                     nFormat.IndexOf("#0") > 0 OrElse
                     (nFormat.IndexOf("0") >= 0 AndAlso nFormat.IndexOf(";") > 0) Then
                     If nFormat.IndexOf("\") >= 0 OrElse
@@ -808,7 +808,8 @@ Module mduExcel
         Dim bNumOnly As Boolean = CBool(modeFlags And eMODE_FLAG.NumberOnly)
         Dim bLowerCase As Boolean = CBool(modeFlags And eMODE_FLAG.LowerCase)
         Dim bRmSpace As Boolean = CBool(modeFlags And eMODE_FLAG.RemoveSpace)
-        If val <> cCMD_UNDO Then
+        ' クリア（空の値）は変換せずに空のまま書く
+        If val <> cCMD_UNDO AndAlso val <> "" Then
             If bNumOnly Then
                 val = ConvertToNumStr(val)
                 If val = "" Then
@@ -833,6 +834,10 @@ Module mduExcel
         Dim numVal As Decimal = 0
         Dim dtVal As Date = Date.MaxValue
 
+        ' クリア（空の値）はどの書式でも空のまま書く
+        If val = "" Then
+            Return val
+        End If
         Select Case eTyp
             Case eVAR_TYPE.Gen, eVAR_TYPE.Str
                 val = ConvertToAlphaStr(val, bLowerCase, bRmSpace)

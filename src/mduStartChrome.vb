@@ -11,11 +11,15 @@ Friend Module mduStartChrome
         Dim bOtherProc As Boolean = False
         Dim proc As Process
         For Each proc In Process.GetProcesses
-            If proc.ProcessName.IndexOf("chrome") >= 0 OrElse proc.ProcessName.IndexOf("msedge") >= 0 Then
-                If proc.MainWindowTitle.IndexOf("Excel聞き取り上手") >= 0 Then
-                    bOtherProc = True
+            Try
+                If proc.ProcessName.IndexOf("chrome") >= 0 OrElse proc.ProcessName.IndexOf("msedge") >= 0 Then
+                    If proc.MainWindowTitle.IndexOf("Excel聞き取り上手") >= 0 Then
+                        bOtherProc = True
+                    End If
                 End If
-            End If
+            Catch ex As InvalidOperationException
+                ' 一覧の取得後に終了したプロセスは飛ばす
+            End Try
             proc.Close()
             If bOtherProc Then Return True '他のブラウザで起動済み...
         Next
@@ -34,12 +38,16 @@ Friend Module mduStartChrome
     Public Sub StopBrowser()
         Dim proc As Process
         For Each proc In Process.GetProcesses
-            If proc.ProcessName.IndexOf("chrome") >= 0 Then
-                Dim hWnd As IntPtr = proc.MainWindowHandle
-                If hWnd <> Nothing Then
-                    PostMessage(hWnd, cWM_SYSCOMMAND, cSC_CLOSE, 0)
+            Try
+                If proc.ProcessName.IndexOf("chrome") >= 0 Then
+                    Dim hWnd As IntPtr = proc.MainWindowHandle
+                    If hWnd <> Nothing Then
+                        PostMessage(hWnd, cWM_SYSCOMMAND, cSC_CLOSE, 0)
+                    End If
                 End If
-            End If
+            Catch ex As InvalidOperationException
+                ' 一覧の取得後に終了したプロセスは飛ばす
+            End Try
             proc.Close()
         Next
     End Sub

@@ -1,7 +1,7 @@
 ' Stands in for Windows Script Host's CScript.exe and the netsh commands its scripts run
-' (listAlc.vbs, addAlc.vbs, delAlc.vbs beside WelroVik.exe). `CScript.exe <file.vbs>` finds the
+' (listAlc.vbs and addAlc.vbs beside WelroVik.exe). `CScript.exe <file.vbs>` finds the
 ' netsh command the script holds, either as sh.Exec("netsh ...") or as
-' ShellExecute "netsh", "...", and carries out `http show|add|delete urlacl` against a URL
+' ShellExecute "netsh", "...", and carries out `http show|add urlacl` against a URL
 ' reservation list kept in urlacl.txt beside CScript.exe (one "url<TAB>user" a line).
 ' `show urlacl` prints the list in netsh's layout; the elevation (runas) is not asked for.
 Imports System.IO
@@ -26,7 +26,7 @@ Module CScript
         Return Netsh(cmd.Groups(1).Value)
     End Function
 
-    ''' <summary>Carries out `netsh http show|add|delete urlacl [url=...] [user=...]`.</summary>
+    ''' <summary>Carries out `netsh http show|add urlacl [url=...] [user=...]`.</summary>
     Function Netsh(cmdLine As String) As Integer
         Dim words = cmdLine.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
         If words.Length < 3 OrElse words(0).ToLower() <> "http" OrElse words(2).ToLower() <> "urlacl" Then
@@ -63,15 +63,6 @@ Module CScript
                 list.Add(url & vbTab & para("user"))
                 File.WriteAllLines(listFile, list)
                 Console.WriteLine("URL 予約を正しく追加しました")
-                Return 0
-            Case "delete"
-                If found < 0 Then
-                    Console.WriteLine("URL 予約の削除に失敗しました。エラー: 2")
-                    Return 2
-                End If
-                list.RemoveAt(found)
-                File.WriteAllLines(listFile, list)
-                Console.WriteLine("URL 予約を正しく削除しました")
                 Return 0
         End Select
         Console.WriteLine("次のコマンドは見つかりませんでした: " & cmdLine)

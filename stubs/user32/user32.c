@@ -119,14 +119,3 @@ int SendMessage(intptr_t hWnd, uint32_t Msg, intptr_t wParam, intptr_t lParam)
     pclose(clip);
     return 0;
 }
-
-int PostMessage(intptr_t hWnd, uint32_t Msg, intptr_t wParam, intptr_t lParam)
-{
-    return 1;
-}
-
-uint32_t GetWindowThreadProcessId(intptr_t hWnd, uint32_t *lpdwProcessId)
-{
-    if (lpdwProcessId) *lpdwProcessId = hWnd ? (uint32_t)getpid() : 0;
-    return 0;
-}

@@ -14,43 +14,66 @@ Friend Module AppHarness
     ''' <summary>Set to fill a dialog (a Form other than frmMain) before its buttons are pressed.</summary>
     Public FillDialog As Action(Of Form) = Nothing
 
-    Public Sub Start()
-        If MainForm IsNot Nothing Then Return
-        ' The first start has its own test; here the program starts as on any later day.
-        File.Delete(Path.Combine(Application.StartupPath, "firstStart.dat"))
-        Dim ready As New ManualResetEvent(False)
-        Dim ui As New Thread(Sub()
-                                 Dim f As New frmMain()
-                                 ' Runs after frmMain_Load: no browser is opened by the tests.
-                                 AddHandler f.Load, Sub() f.tmrBrowse.Enabled = False
-                                 AddHandler f.Shown, Sub() ready.Set()
-                                 MainForm = f
-                                 Application.Run(f)
-                             End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.IsBackground = True
-        ui.Start()
-        Assert.IsTrue(ready.WaitOne(60000), "frmMain did not start")
-        Dim answerer As New Thread(AddressOf AnswerDialogs) With {.IsBackground = True}
-        answerer.Start()
+    ''' <summary>Starts the program unless it runs. Only the first start's test passes bFirstStart: then firstStart.dat stays.</summary>
+    Public Sub Start(Optional bFirstStart As Boolean = False)
+        If MainForm IsNot Nothing Then
+            Return
+        End If
+        If Not bFirstStart Then
+            File.Delete(Path.Combine(Application.StartupPath, "firstStart.dat"))
+        End If
+        Dim evtReady As New ManualResetEvent(False)
+        Dim thrUi As New Thread(Sub()
+                                    ' The default instance, as the program's start makes it (dlgReservedWord uses it).
+                                    Dim frm As frmMain = My.MyProject.Forms.frmMain
+                                    ' Runs after frmMain_Load: no browser is opened by the tests.
+                                    AddHandler frm.Load, Sub() frm.tmrBrowse.Enabled = False
+                                    AddHandler frm.Shown, Sub() evtReady.Set()
+                                    MainForm = frm
+                                    Application.Run(frm)
+                                End Sub)
+        thrUi.SetApartmentState(ApartmentState.STA)
+        thrUi.IsBackground = True
+        thrUi.Start()
+        ' The first start's agreement is up before frmMain is shown, so the answerer runs first.
+        Dim thrAnswerer As New Thread(AddressOf AnswerDialogs)
+        thrAnswerer.IsBackground = True
+        thrAnswerer.Start()
+        Assert.IsTrue(evtReady.WaitOne(60000), "frmMain did not start")
     End Sub
 
-    ''' <summary>Runs f on frmMain's thread and returns its result.</summary>
-    Public Function OnUi(Of T)(f As Func(Of T)) As T
-        Return CType(MainForm.Invoke(f), T)
+    ''' <summary>Runs func on frmMain's thread and returns its result.</summary>
+    Public Function OnUi(Of T)(func As Func(Of T)) As T
+        Return CType(MainForm.Invoke(func), T)
+    End Function
+
+    ''' <summary>Waits up to 20 seconds for cond, tested on frmMain's thread.</summary>
+    Public Function WaitFor(cond As Func(Of Boolean)) As Boolean
+        For iTry = 1 To 200
+            If OnUi(cond) Then
+                Return True
+            End If
+            Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+
+    ''' <summary>The lines of frmMain's message list.</summary>
+    Public Function Messages() As List(Of String)
+        Return OnUi(Function() MainForm.lstMessage.Items.Cast(Of String).ToList())
     End Function
 
     ''' <summary>Posts a request body to the program's HTTP server and returns the answer.</summary>
-    Public Function Post(body As String) As String
-        Using c As New WebClient With {.Encoding = Text.Encoding.UTF8}
-            c.Headers(HttpRequestHeader.ContentType) = "application/x-www-form-urlencoded; charset=UTF-8"
-            Return c.UploadString("http://localhost:" & SoundInServer.cSREVER_PORT & "/", body).TrimEnd()
+    Public Function Post(sBody As String) As String
+        Using objClient As New WebClient With {.Encoding = Text.Encoding.UTF8}
+            objClient.Headers(HttpRequestHeader.ContentType) = "application/x-www-form-urlencoded; charset=UTF-8"
+            Return objClient.UploadString("http://localhost:" & SoundInServer.cSREVER_PORT & "/", sBody).TrimEnd()
         End Using
     End Function
 
     ''' <summary>Posts a phrase as the page does: parameter1= and "XX^phrase", XX the mode flags.</summary>
-    Public Function Say(phrase As String, Optional flags As mduExcel.eMODE_FLAG = mduExcel.eMODE_FLAG.None) As String
-        Return Post("parameter1=" & Uri.EscapeDataString(CInt(flags).ToString("X2") & "^" & phrase))
+    Public Function Say(sPhrase As String, Optional modeFlags As mduExcel.eMODE_FLAG = mduExcel.eMODE_FLAG.None) As String
+        Return Post("parameter1=" & Uri.EscapeDataString(CInt(modeFlags).ToString("X2") & "^" & sPhrase))
     End Function
 
     Private Sub AnswerDialogs()
@@ -64,33 +87,43 @@ Friend Module AppHarness
     End Sub
 
     Private Sub AnswerOnce()
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If f Is MainForm OrElse Not f.Visible OrElse Not f.Modal Then Continue For
-            Dim texts As New List(Of String) From {f.Text}
-            Dim buttons As New List(Of Button)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If frm Is MainForm OrElse Not frm.Visible OrElse Not frm.Modal Then
+                Continue For
+            End If
+            Dim lstText As New List(Of String) From {frm.Text}
+            Dim lstButton As New List(Of Button)
             ' Mono's MessageBox draws its text itself and keeps it in a private field.
-            Dim msg = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            If msg IsNot Nothing Then texts.Add(CStr(msg.GetValue(f)))
-            Collect(f, texts, buttons)
+            Dim fldMsg = frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If fldMsg IsNot Nothing Then
+                lstText.Add(CStr(fldMsg.GetValue(frm)))
+            End If
+            Collect(frm, lstText, lstButton)
             SyncLock Shown
-                Shown.Add(String.Join(vbLf, texts))
+                Shown.Add(String.Join(vbLf, lstText))
             End SyncLock
-            If FillDialog IsNot Nothing Then FillDialog(f)
-            For Each a In Answers
-                Dim b = buttons.FirstOrDefault(Function(x) x.Text = a AndAlso x.Visible AndAlso x.Enabled)
-                If b IsNot Nothing Then
-                    b.PerformClick()
+            If FillDialog IsNot Nothing Then
+                FillDialog(frm)
+            End If
+            For Each sAnswer In Answers
+                Dim btnFound = lstButton.FirstOrDefault(Function(btn) btn.Text = sAnswer AndAlso btn.Visible AndAlso btn.Enabled)
+                If btnFound IsNot Nothing Then
+                    btnFound.PerformClick()
                     Exit For
                 End If
             Next
         Next
     End Sub
 
-    Private Sub Collect(c As Control, texts As List(Of String), buttons As List(Of Button))
-        For Each child As Control In c.Controls
-            If TypeOf child Is Button Then buttons.Add(CType(child, Button))
-            If Not String.IsNullOrEmpty(child.Text) Then texts.Add(child.Text)
-            Collect(child, texts, buttons)
+    Private Sub Collect(ctlParent As Control, lstText As List(Of String), lstButton As List(Of Button))
+        For Each ctlChild As Control In ctlParent.Controls
+            If TypeOf ctlChild Is Button Then
+                lstButton.Add(CType(ctlChild, Button))
+            End If
+            If Not String.IsNullOrEmpty(ctlChild.Text) Then
+                lstText.Add(ctlChild.Text)
+            End If
+            Collect(ctlChild, lstText, lstButton)
         Next
     End Sub
 End Module

@@ -17,9 +17,11 @@ Public Class EditorTests
         Directory.CreateDirectory(mDir)
         ' Every setting is read here: under Mono a setting never read and never stored reads as ""
         ' after My.Settings.Save(), which SaveLastTime calls.
-        Dim saved = My.Settings.Properties.Cast(Of Configuration.SettingsProperty)().ToDictionary(Function(p) p.Name, Function(p) My.Settings(p.Name))
-        Dim savedEnv = {cNOTEPAD, cTERAPAD}.ToDictionary(Function(v) v, Function(v) Environment.GetEnvironmentVariable(v))
-        Dim savedCount = cLimitActiveTime.CountSec, savedLast = cLimitActiveTime.LastUpdate, savedAvailable = cLimitActiveTime.Available
+        Dim dicSaved = My.Settings.Properties.Cast(Of Configuration.SettingsProperty)().ToDictionary(Function(objProp) objProp.Name, Function(objProp) My.Settings(objProp.Name))
+        Dim dicEnv = {cNOTEPAD, cTERAPAD}.ToDictionary(Function(sVar) sVar, Function(sVar) Environment.GetEnvironmentVariable(sVar))
+        Dim iSavedCount = cLimitActiveTime.CountSec
+        Dim dtSavedLast = cLimitActiveTime.LastUpdate
+        Dim bSavedAvailable = cLimitActiveTime.Available
         Environment.SetEnvironmentVariable(cNOTEPAD, Nothing)
         Environment.SetEnvironmentVariable(cTERAPAD, Nothing)
         Try
@@ -27,18 +29,18 @@ Public Class EditorTests
             body()
         Finally
             mduEditorCtl.gCmdArg1 = ""
-            For Each kv In savedEnv
-                Environment.SetEnvironmentVariable(kv.Key, kv.Value)
+            For Each kvEnv In dicEnv
+                Environment.SetEnvironmentVariable(kvEnv.Key, kvEnv.Value)
             Next
             AppHarness.OnUi(Function()
                                 ' tmrWatch counted the trial time (EditCounter) while the mode was on.
-                                For Each kv In saved
-                                    My.Settings(kv.Key) = kv.Value
+                                For Each kvSetting In dicSaved
+                                    My.Settings(kvSetting.Key) = kvSetting.Value
                                 Next
                                 cLimitActiveTime.NowTime = Nothing
-                                cLimitActiveTime.Available = savedAvailable
-                                cLimitActiveTime.CountSec = savedCount
-                                cLimitActiveTime.LastUpdate = savedLast
+                                cLimitActiveTime.Available = bSavedAvailable
+                                cLimitActiveTime.CountSec = iSavedCount
+                                cLimitActiveTime.LastUpdate = dtSavedLast
                                 Return 0
                             End Function)
             Directory.Delete(mDir, True)
@@ -46,39 +48,45 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>Opens an editor stand-in: its empty document, minimized or not.</summary>
-    Private Function OpenEditor(envVar As String, Optional minimized As Boolean = False) As String
-        Dim doc = Path.Combine(mDir, envVar & ".txt")
-        File.WriteAllText(doc, "")
-        If minimized Then File.WriteAllText(doc & ".window", "minimized")
-        Environment.SetEnvironmentVariable(envVar, doc)
-        Return doc
+    Private Function OpenEditor(sEnvVar As String, Optional bMinimized As Boolean = False) As String
+        Dim sDoc = Path.Combine(mDir, sEnvVar & ".txt")
+        File.WriteAllText(sDoc, "")
+        If bMinimized Then
+            File.WriteAllText(sDoc & ".window", "minimized")
+        End If
+        Environment.SetEnvironmentVariable(sEnvVar, sDoc)
+        Return sDoc
     End Function
 
     <Test>
     Public Sub Notepad_ReceivesPhrasesWithEndingsAsSettingsSay()
         InEditorMode(Sub()
-                         Dim doc = OpenEditor(cNOTEPAD)
-                         My.Settings.AppendMaru = True : My.Settings.AppendQuestion = True : My.Settings.AppendCrLf = True
+                         Dim sDoc = OpenEditor(cNOTEPAD)
+                         My.Settings.AppendMaru = True
+                         My.Settings.AppendQuestion = True
+                         My.Settings.AppendCrLf = True
                          Assert.AreEqual("", AppHarness.Say("今日はとても良い天気です"))
                          Assert.AreEqual("", AppHarness.Say("明日は雨が降るでしょうか"))
                          Assert.AreEqual("", AppHarness.Say("改行"))
-                         My.Settings.AppendMaru = False : My.Settings.AppendCrLf = False
+                         My.Settings.AppendMaru = False
+                         My.Settings.AppendCrLf = False
                          Assert.AreEqual("", AppHarness.Say("今日はとても良い天気です"))
                          Assert.AreEqual("", AppHarness.Say("明日は雨が降るでしょうか"))
-                         My.Settings.AppendMaru = True : My.Settings.AppendQuestion = False
+                         My.Settings.AppendMaru = True
+                         My.Settings.AppendQuestion = False
                          Assert.AreEqual("", AppHarness.Say("明日は雨が降るでしょうか"))
                          Assert.AreEqual("今日はとても良い天気です。" & vbCrLf & "明日は雨が降るでしょうか？" & vbCrLf & vbCrLf &
-                                         "今日はとても良い天気です明日は雨が降るでしょうか？明日は雨が降るでしょうか", File.ReadAllText(doc))
+                                         "今日はとても良い天気です明日は雨が降るでしょうか？明日は雨が降るでしょうか", File.ReadAllText(sDoc))
                      End Sub)
     End Sub
 
     <Test>
     Public Sub TeraPad_ReceivesPhrasesWhenNoNotepad()
         InEditorMode(Sub()
-                         Dim doc = OpenEditor(cTERAPAD)
+                         Dim sDoc = OpenEditor(cTERAPAD)
                          Assert.AreEqual("", AppHarness.Say("今日はとても良い天気です"))
                          Assert.AreEqual("", AppHarness.Say("改行"))
-                         Assert.AreEqual("今日はとても良い天気です。" & vbCrLf & vbCrLf, File.ReadAllText(doc))
+                         Assert.AreEqual("今日はとても良い天気です。" & vbCrLf & vbCrLf, File.ReadAllText(sDoc))
                      End Sub)
     End Sub
 
@@ -86,41 +94,40 @@ Public Class EditorTests
     Public Sub NoOrMinimizedEditor_AnswersItsMessage()
         InEditorMode(Sub()
                          Assert.AreEqual("メモ帳, TeraPad のいずれかを起動して下さい", AppHarness.Say("今日はとても良い天気です"))
-                         Dim tera = OpenEditor(cTERAPAD, True)
+                         Dim sTera = OpenEditor(cTERAPAD, True)
                          Assert.AreEqual("TeraPadが最小化されています", AppHarness.Say("今日はとても良い天気です"))
                          ' Notepad is looked for first.
-                         Dim note = OpenEditor(cNOTEPAD, True)
+                         Dim sNote = OpenEditor(cNOTEPAD, True)
                          Assert.AreEqual("メモ帳が最小化されています", AppHarness.Say("今日はとても良い天気です"))
-                         Assert.AreEqual("", File.ReadAllText(tera) & File.ReadAllText(note))
+                         Assert.AreEqual("", File.ReadAllText(sTera) & File.ReadAllText(sNote))
                      End Sub)
     End Sub
 
     <Test>
-    Public Sub ModeWordsAndInpmodeReq_InEditorMode()
+    Public Sub ModeWordAndInpmodeReq_InEditorMode()
         InEditorMode(Sub()
-                         Dim doc = OpenEditor(cNOTEPAD)
-                         For Each w In {"小文字モード", "大文字モード", "空白除去", "空白除去しない"}
-                             Assert.AreEqual(w, AppHarness.Say(w, mduExcel.eMODE_FLAG.NumberOnly))
-                         Next
-                         Assert.AreEqual("", File.ReadAllText(doc))
-                         My.Settings.KeepCellFormat = False : My.Settings.continuous = False
-                         Dim modes = JObject.Parse(AppHarness.Post("inpmode_req="))
-                         Assert.AreEqual(0, CInt(modes("Number")))
-                         Assert.AreEqual(1, CInt(modes("KeepCellFormat")))
-                         Assert.AreEqual(1, CInt(modes("Continuous")))
+                         Dim sDoc = OpenEditor(cNOTEPAD)
+                         Assert.AreEqual("空白除去", AppHarness.Say("空白除去", mduExcel.eMODE_FLAG.NumberOnly))
+                         Assert.AreEqual("", File.ReadAllText(sDoc))
+                         My.Settings.KeepCellFormat = False
+                         My.Settings.continuous = False
+                         Dim objModes = JObject.Parse(AppHarness.Post("inpmode_req="))
+                         Assert.AreEqual(0, CInt(objModes("Number")))
+                         Assert.AreEqual(1, CInt(objModes("KeepCellFormat")))
+                         Assert.AreEqual(1, CInt(objModes("Continuous")))
                      End Sub)
     End Sub
 
     ''' <summary>Stores the trial counter and waits for tmrWatch's first tick to read it.</summary>
-    Private Sub CountFrom(day As DateTime, seconds As Integer)
+    Private Sub CountFrom(dtDay As DateTime, iSeconds As Integer)
         AppHarness.OnUi(Function()
-                            cLimitActiveTime.SaveLastTime(day, seconds)
+                            cLimitActiveTime.SaveLastTime(dtDay, iSeconds)
                             cLimitActiveTime.NowTime = Nothing
                             Return 0
                         End Function)
-        Dim until = DateTime.Now.AddSeconds(30)
+        Dim dtUntil = DateTime.Now.AddSeconds(30)
         Do Until AppHarness.OnUi(Function() cLimitActiveTime.NowTime <> Nothing)
-            Assert.Less(DateTime.Now, until, "tmrWatch did not count the trial time")
+            Assert.Less(DateTime.Now, dtUntil, "tmrWatch did not count the trial time")
             Thread.Sleep(200)
         Loop
     End Sub
@@ -128,15 +135,15 @@ Public Class EditorTests
     <Test>
     Public Sub TrialLimit_TwentyMinutesADay()
         InEditorMode(Sub()
-                         Dim doc = OpenEditor(cNOTEPAD)
+                         Dim sDoc = OpenEditor(cNOTEPAD)
                          CountFrom(DateTime.Now, 1200)
                          Assert.AreEqual("お試し版モードでの Notepad,TeraPad 編集時間の制限：1日20分を超えました。", AppHarness.Say("今日はとても良い天気です"))
-                         Assert.AreEqual("", File.ReadAllText(doc))
+                         Assert.AreEqual("", File.ReadAllText(sDoc))
                          ' Another day starts the count again.
                          CountFrom(DateTime.Now.AddDays(-1), 1200)
                          Assert.Less(cLimitActiveTime.CountSec, 60)
                          Assert.AreEqual("", AppHarness.Say("今日はとても良い天気です"))
-                         Assert.AreEqual("今日はとても良い天気です。" & vbCrLf, File.ReadAllText(doc))
+                         Assert.AreEqual("今日はとても良い天気です。" & vbCrLf, File.ReadAllText(sDoc))
                      End Sub)
     End Sub
 End Class

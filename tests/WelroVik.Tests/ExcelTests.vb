@@ -3,7 +3,9 @@
 ''' written with "|" here for TAB). The program runs in trial mode: cells A1:H8, お試し in the name.
 ''' </summary>
 Public Class ExcelTests
-    Private mDir, mBook, mOldBook As String
+    Private mDir As String
+    Private mBook As String
+    Private mOldBook As String
 
     <SetUp>
     Public Sub OpenBook()
@@ -21,9 +23,9 @@ Public Class ExcelTests
     End Sub
 
     ''' <summary>Writes a saved book with these lines, points the stand-ins at it and lets the watch see it.</summary>
-    Private Sub Book(name As String, ParamArray lines As String())
-        mBook = Path.Combine(mDir, name)
-        File.WriteAllLines(mBook, {"saved|2026/12/01 10:00:00", "window|normal", "sheet|Sheet1", "protect|0"}.Concat(lines).Select(Function(l) l.Replace("|", vbTab)))
+    Private Sub Book(sName As String, ParamArray aryLine As String())
+        mBook = Path.Combine(mDir, sName)
+        File.WriteAllLines(mBook, {"saved|2026/12/01 10:00:00", "window|normal", "sheet|Sheet1", "protect|0"}.Concat(aryLine).Select(Function(sLine) sLine.Replace("|", vbTab)))
         Environment.SetEnvironmentVariable("WELROVIK_EXCEL_BOOK", mBook)
         Watch()
     End Sub
@@ -36,19 +38,19 @@ Public Class ExcelTests
     End Sub
 
     ''' <summary>The rest of the book's first line starting with these fields, Nothing if none.</summary>
-    Private Function Entry(ParamArray keys As String()) As String
-        Dim p As String = String.Join(vbTab, keys) & vbTab
-        Return File.ReadAllLines(mBook).Where(Function(l) l.StartsWith(p)).Select(Function(l) l.Substring(p.Length).Replace(vbTab, "|")).FirstOrDefault()
+    Private Function Entry(ParamArray aryKey As String()) As String
+        Dim sPrefix As String = String.Join(vbTab, aryKey) & vbTab
+        Return File.ReadAllLines(mBook).Where(Function(sLine) sLine.StartsWith(sPrefix)).Select(Function(sLine) sLine.Substring(sPrefix.Length).Replace(vbTab, "|")).FirstOrDefault()
     End Function
 
     ''' <summary>Replaces the book's line of this kind, as Excel would change it meanwhile.</summary>
-    Private Sub Edit(kind As String, value As String)
-        File.WriteAllLines(mBook, File.ReadAllLines(mBook).Select(Function(l) If(l.StartsWith(kind & vbTab), kind & vbTab & value, l)))
+    Private Sub Edit(sKind As String, sValue As String)
+        File.WriteAllLines(mBook, File.ReadAllLines(mBook).Select(Function(sLine) If(sLine.StartsWith(sKind & vbTab), sKind & vbTab & sValue, sLine)))
     End Sub
 
     ''' <summary>Appends lines to the book (a later active, sheet ... line wins).</summary>
-    Private Sub Add(ParamArray lines As String())
-        File.AppendAllLines(mBook, lines.Select(Function(l) l.Replace("|", vbTab)))
+    Private Sub Add(ParamArray aryLine As String())
+        File.AppendAllLines(mBook, aryLine.Select(Function(sLine) sLine.Replace("|", vbTab)))
     End Sub
 
     <Test>
@@ -58,14 +60,14 @@ Public Class ExcelTests
         Assert.AreEqual("ABC-12", Say("abc ハイフン 12", mduExcel.eMODE_FLAG.RemoveSpace))
         Assert.AreEqual("ABC-12", Entry("cell", "B5"))
         ' The user dictionary comes first of all.
-        Dim dic As String = Path.Combine(Application.StartupPath, "UserDic.txt")
-        File.WriteAllText(dic, "えっくすわい" & vbTab & "XY" & vbCrLf)
+        Dim sDic As String = Path.Combine(Application.StartupPath, "UserDic.txt")
+        File.WriteAllText(sDic, "えっくすわい" & vbTab & "XY" & vbCrLf)
         dlgUserDic.LoadDictionary()
         Try
             Assert.AreEqual("XY1", Say("えっくすわい1"))
             Assert.AreEqual("XY1", Entry("cell", "B5"))
         Finally
-            File.Delete(dic)
+            File.Delete(sDic)
             dlgUserDic.LoadDictionary()
         End Try
         ' A spoken formula is written as text.
@@ -74,8 +76,26 @@ Public Class ExcelTests
     End Sub
 
     <Test>
+    Public Sub Mute_AnswersPausedAndWritesNothing()
+        Dim setMute = Function(bMute As Boolean)
+                          AppHarness.MainForm.chkMute.Checked = bMute
+                          Return 0
+                      End Function
+        AppHarness.OnUi(Function() setMute(True))
+        Try
+            Assert.AreEqual("'一時停止中です。", Say("5"))
+            Assert.IsNull(Entry("cell", "B5"))
+        Finally
+            AppHarness.OnUi(Function() setMute(False))
+        End Try
+        Assert.AreEqual("5", Say("5"))
+        Assert.AreEqual("5", Entry("cell", "B5"))
+    End Sub
+
+    <Test>
     Public Sub Move_SpeaksGuideRowAndColumn()
-        Dim row As String = My.Settings.guideRow, col As String = My.Settings.guideCol
+        Dim sRow As String = My.Settings.guideRow
+        Dim sCol As String = My.Settings.guideCol
         My.Settings.guideRow = "1"
         My.Settings.guideCol = "A"
         Try
@@ -91,8 +111,8 @@ Public Class ExcelTests
             Assert.AreEqual("セルを移動できません", Say("左に進む"))
             Assert.AreEqual("A5", Entry("active"))
         Finally
-            My.Settings.guideRow = row
-            My.Settings.guideCol = col
+            My.Settings.guideRow = sRow
+            My.Settings.guideCol = sCol
         End Try
     End Sub
 
@@ -110,7 +130,8 @@ Public Class ExcelTests
         Add("cell|B5|100", "format|B5|#,##0")
         Assert.AreEqual("200", Say("二百", mduExcel.eMODE_FLAG.NumberOnly))
         Assert.AreEqual("200|", Entry("cell", "B5") & "|" & Entry("format", "B5"))
-        Assert.AreEqual("クリア", Say("クリア"))
+        ' Clearing empties the cell in number mode too.
+        Assert.AreEqual("クリア", Say("クリア", mduExcel.eMODE_FLAG.NumberOnly))
         Assert.IsNull(Entry("cell", "B5"))
         Say("右に進む")
         Assert.AreEqual("元に戻す", Say("元に戻す"))
@@ -127,7 +148,7 @@ Public Class ExcelTests
         Assert.AreEqual("polyline|66.96,78.12 72,88.2 79.2,73.8|1.5|0|1|1|1", Entry("shape", "5,2:shape"))
         Assert.AreEqual("丸いマーク", Say("丸いマーク"))
         Assert.AreEqual("9|52.8,74.52,38.4,12.96|1.1|0|0|1|1", Entry("shape", "5,2:shape"))
-        Assert.AreEqual(2, File.ReadAllLines(mBook).Count(Function(l) l.StartsWith("shape")))
+        Assert.AreEqual(2, File.ReadAllLines(mBook).Count(Function(sLine) sLine.StartsWith("shape")))
         Assert.AreEqual("図形をクリア", Say("図形をクリア"))
         Assert.IsNull(Entry("shape", "5,2:shape"))
         Assert.IsNotNull(Entry("shape", "3,3:shape"))
@@ -138,7 +159,8 @@ Public Class ExcelTests
 
     <Test>
     Public Sub Macro_RunsWithSpokenArgumentOrFails()
-        Dim name As String = My.Settings.macroName1, num As Boolean = My.Settings.macroParaNum1
+        Dim sName As String = My.Settings.macroName1
+        Dim bNum As Boolean = My.Settings.macroParaNum1
         My.Settings.macroName1 = "集計"
         My.Settings.macroParaNum1 = True
         Try
@@ -151,32 +173,39 @@ Public Class ExcelTests
             My.Settings.macroName1 = "合計"
             Assert.AreEqual(mduExcel.cER_EXCEL_CTRL, Say("合計"))
         Finally
-            My.Settings.macroName1 = name
-            My.Settings.macroParaNum1 = num
+            My.Settings.macroName1 = sName
+            My.Settings.macroParaNum1 = bNum
         End Try
     End Sub
 
     <Test>
     Public Sub KeepCellFormat_ConvertsByNumberAndDateFormat()
-        Dim keep As Boolean = My.Settings.KeepCellFormat
+        Dim bKeep As Boolean = My.Settings.KeepCellFormat
         My.Settings.KeepCellFormat = True
         Try
-            Add("format|B5|#,##0", "format|C5|yyyy/m/d")
+            Add("format|B5|#,##0", "format|C5|yyyy/m/d", "format|D5|0.00")
             Assert.AreEqual("1500", Say("千五百"))
             Assert.AreEqual("1500|#,##0", Entry("cell", "B5") & "|" & Entry("format", "B5"))
+            ' Clearing a number cell leaves it empty, and its format.
+            Assert.AreEqual("クリア", Say("クリア"))
+            Assert.AreEqual("|#,##0", Entry("cell", "B5") & "|" & Entry("format", "B5"))
             Say("右に進む")
             Assert.AreEqual("2026/12/24 00:00:00", Say("2026/12/24"))
             Assert.AreEqual("2026/12/24|yyyy/m/d", Entry("cell", "C5") & "|" & Entry("format", "C5"))
             Assert.AreEqual("日付時刻として聞き取れません", Say("あした"))
             Assert.AreEqual("2026/12/24", Entry("cell", "C5"))
+            ' A format that starts with 0.0 is a number format too.
+            Say("右に進む")
+            Assert.AreEqual("12", Say("十二"))
+            Assert.AreEqual("12|0.00", Entry("cell", "D5") & "|" & Entry("format", "D5"))
         Finally
-            My.Settings.KeepCellFormat = keep
+            My.Settings.KeepCellFormat = bKeep
         End Try
     End Sub
 
     <Test>
     Public Sub AutoMove_AdvancesAfterWriteButNotAfterUndo()
-        Dim autoMove As Integer = My.Settings.autoMove
+        Dim iAutoMove As Integer = My.Settings.autoMove
         Try
             My.Settings.autoMove = 1
             Assert.AreEqual("1", Say("1"))
@@ -188,7 +217,55 @@ Public Class ExcelTests
             Assert.AreEqual("C5", Entry("active"))
             Assert.IsNull(Entry("cell", "C5"))
         Finally
-            My.Settings.autoMove = autoMove
+            My.Settings.autoMove = iAutoMove
+        End Try
+    End Sub
+
+    ''' <summary>btnSettings opens dlgRecogPara: what 保存 stores, the next phrase follows; a refused entry stores nothing.</summary>
+    <Test>
+    Public Sub SettingsDialog_SavedValuesTakeEffect_NonNumericRowRefused()
+        Dim iAutoMove As Integer = My.Settings.autoMove
+        Dim sRow As String = My.Settings.guideRow
+        Dim arySaved = AppHarness.Answers
+        Dim sGuideRow As String = "x"
+        ' 保存 with the row filled in, after the answerer's call (a refusal is another modal box); a
+        ' dialog still open after that was refused, and is cancelled.
+        AppHarness.FillDialog = Sub(frm)
+                                    Dim dlgPara = TryCast(frm, dlgRecogPara)
+                                    If dlgPara Is Nothing Then
+                                        Return
+                                    End If
+                                    If dlgPara.txtGuideRow.Text = sGuideRow Then
+                                        AppHarness.Answers = {"キャンセル", "OK"}
+                                    Else
+                                        dlgPara.txtGuideRow.Text = sGuideRow
+                                        dlgPara.rdoMoveLower.Checked = True
+                                        AppHarness.Answers = {"OK"}
+                                        dlgPara.BeginInvoke(New Action(AddressOf dlgPara.btnOk.PerformClick))
+                                    End If
+                                End Sub
+        Dim openSettings = Function()
+                               AppHarness.MainForm.btnSettings.PerformClick()
+                               Return 0
+                           End Function
+        Try
+            AppHarness.OnUi(openSettings)
+            Assert.That(AppHarness.Shown, Has.Some.Contains("数字を入力して下さい。"))
+            Assert.AreEqual(iAutoMove, My.Settings.autoMove)
+            Assert.AreEqual(sRow, My.Settings.guideRow)
+
+            sGuideRow = "1"
+            AppHarness.OnUi(openSettings)
+            Assert.AreEqual(CInt(dlgRecogPara.eAUTO_MOVE.Bottom), New My.MySettings().autoMove)
+            Assert.AreEqual("1", My.Settings.guideRow)
+            Assert.AreEqual("1", Say("1"))
+            Assert.AreEqual("B6", Entry("active"))
+        Finally
+            AppHarness.Answers = arySaved
+            AppHarness.FillDialog = Nothing
+            My.Settings.autoMove = iAutoMove
+            My.Settings.guideRow = sRow
+            My.Settings.Save()
         End Try
     End Sub
 
@@ -206,12 +283,12 @@ Public Class ExcelTests
 
     <Test>
     Public Sub WatchExcelOpen_ClearsHistoryWhenCaptionChanges()
-        Dim first As String = mBook
+        Dim sFirst As String = mBook
         Say("1")
-        File.Copy(first, Path.Combine(mDir, "お試しBook2.txt"))
+        File.Copy(sFirst, Path.Combine(mDir, "お試しBook2.txt"))
         Environment.SetEnvironmentVariable("WELROVIK_EXCEL_BOOK", Path.Combine(mDir, "お試しBook2.txt"))
         Watch()
-        Environment.SetEnvironmentVariable("WELROVIK_EXCEL_BOOK", first)
+        Environment.SetEnvironmentVariable("WELROVIK_EXCEL_BOOK", sFirst)
         Watch()
         Assert.AreEqual("元に戻す,履歴はありません", Say("元に戻す"))
         Assert.AreEqual("1", Entry("cell", "B5"))
@@ -245,7 +322,7 @@ Public Class ExcelTests
         Assert.AreEqual(mduExcel.cER_NOT_FIND_EXCEL, Say("8"))
     End Sub
 
-    Private Function Say(phrase As String, Optional flags As mduExcel.eMODE_FLAG = mduExcel.eMODE_FLAG.None) As String
-        Return AppHarness.Say(phrase, flags)
+    Private Function Say(sPhrase As String, Optional modeFlags As mduExcel.eMODE_FLAG = mduExcel.eMODE_FLAG.None) As String
+        Return AppHarness.Say(sPhrase, modeFlags)
     End Function
 End Class

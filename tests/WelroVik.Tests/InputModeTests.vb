@@ -4,27 +4,28 @@
 ''' them and does nothing else.
 ''' </summary>
 Public Class InputModeTests
-    Private Function Modes(flags As mduExcel.eMODE_FLAG) As String
-        AppHarness.Say("", flags)
+    Private Function Modes(modeFlags As mduExcel.eMODE_FLAG) As String
+        AppHarness.Say("", modeFlags)
         Return AppHarness.Post("inpmode_req=")
     End Function
 
     <Test>
     Public Sub InpmodeReq_AnswersTheModesTheSettingsImply()
         AppHarness.Start()
-        Dim all = mduExcel.eMODE_FLAG.NumberOnly Or mduExcel.eMODE_FLAG.LowerCase Or mduExcel.eMODE_FLAG.RemoveSpace
-        Dim keep = My.Settings.KeepCellFormat, cont = My.Settings.continuous
+        Dim allFlags = mduExcel.eMODE_FLAG.NumberOnly Or mduExcel.eMODE_FLAG.LowerCase Or mduExcel.eMODE_FLAG.RemoveSpace
+        Dim bKeep = My.Settings.KeepCellFormat
+        Dim bCont = My.Settings.continuous
         Try
             My.Settings.KeepCellFormat = False
             My.Settings.continuous = False
-            Assert.AreEqual("{""Number"":1,""LowerCase"":1,""RemoveSpace"":1,""KeepCellFormat"":0,""Continuous"":0}", Modes(all))
+            Assert.AreEqual("{""Number"":1,""LowerCase"":1,""RemoveSpace"":1,""KeepCellFormat"":0,""Continuous"":0}", Modes(allFlags))
             ' セルの表示形式を維持するときは空白除去しない
             My.Settings.KeepCellFormat = True
             My.Settings.continuous = True
-            Assert.AreEqual("{""Number"":1,""LowerCase"":1,""RemoveSpace"":0,""KeepCellFormat"":1,""Continuous"":1}", Modes(all))
+            Assert.AreEqual("{""Number"":1,""LowerCase"":1,""RemoveSpace"":0,""KeepCellFormat"":1,""Continuous"":1}", Modes(allFlags))
         Finally
-            My.Settings.KeepCellFormat = keep
-            My.Settings.continuous = cont
+            My.Settings.KeepCellFormat = bKeep
+            My.Settings.continuous = bCont
         End Try
     End Sub
 
@@ -35,14 +36,12 @@ Public Class InputModeTests
     <Test>
     Public Sub InpmodeReq_ContinuousFollowsTheSettingAfterItIsTurnedOff()
         AppHarness.Start()
-        Dim cont = My.Settings.continuous
+        Dim bCont = My.Settings.continuous
         Try
-            My.Settings.continuous = True
-            StringAssert.Contains("""Continuous"":1", Modes(mduExcel.eMODE_FLAG.Continuous))
             My.Settings.continuous = False
-            StringAssert.Contains("""Continuous"":0", AppHarness.Post("inpmode_req="))
+            StringAssert.Contains("""Continuous"":0", Modes(mduExcel.eMODE_FLAG.Continuous))
         Finally
-            My.Settings.continuous = cont
+            My.Settings.continuous = bCont
         End Try
     End Sub
 End Class

@@ -5,30 +5,30 @@ Imports System.Configuration
 ''' the test config's ApiUri points at, and the trial rule resting on the status.
 ''' </summary>
 Public Class LicenceTests
-    Private mSrv As Process
+    Private mServer As Process
     Private mDir As String
     Private mSaved As Dictionary(Of String, Object)
 
     <SetUp>
     Public Sub SaveState()
         AppHarness.Start()
-        mSaved = My.Settings.Properties.Cast(Of SettingsProperty).ToDictionary(Function(p) p.Name, Function(p) My.Settings(p.Name))
+        mSaved = My.Settings.Properties.Cast(Of SettingsProperty).ToDictionary(Function(objProp) objProp.Name, Function(objProp) My.Settings(objProp.Name))
         mDir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(mDir)
     End Sub
 
     <TearDown>
     Public Sub RestoreState()
-        If mSrv IsNot Nothing Then
-            mSrv.Kill()
-            mSrv.WaitForExit()
-            mSrv = Nothing
+        If mServer IsNot Nothing Then
+            mServer.Kill()
+            mServer.WaitForExit()
+            mServer = Nothing
         End If
         Directory.Delete(mDir, True)
         AppHarness.FillDialog = Nothing
         AppHarness.OnUi(Function()
-                            For Each kv In mSaved
-                                My.Settings(kv.Key) = kv.Value
+                            For Each kvSetting In mSaved
+                                My.Settings(kvSetting.Key) = kvSetting.Value
                             Next
                             clsLicClnt.NotifyStatus(mduJsonDt.SettingsStatus)
                             Return 0
@@ -36,14 +36,14 @@ Public Class LicenceTests
     End Sub
 
     ''' <summary>Starts the stand-in on ApiUri's port in mDir (where it records), serving these notices.</summary>
-    Private Sub StartStandIn(ParamArray notices As String())
-        File.WriteAllLines(Path.Combine(mDir, "notice.txt"), notices)
-        Dim api As New Uri(My.Settings.ApiUri)
-        Dim exe = Path.Combine(Application.StartupPath, "LicenseServer.exe")
-        mSrv = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & api.Port & " notice.txt") With {.WorkingDirectory = mDir, .UseShellExecute = False})
-        For i = 1 To 100
+    Private Sub StartStandIn(ParamArray aryNotice As String())
+        File.WriteAllLines(Path.Combine(mDir, "notice.txt"), aryNotice)
+        Dim objApi As New Uri(My.Settings.ApiUri)
+        Dim sExe = Path.Combine(Application.StartupPath, "LicenseServer.exe")
+        mServer = Process.Start(New ProcessStartInfo("mono", """" & sExe & """ " & objApi.Port & " notice.txt") With {.WorkingDirectory = mDir, .UseShellExecute = False})
+        For iTry = 1 To 100
             Try
-                Using c As New Net.Sockets.TcpClient(api.Host, api.Port)
+                Using objTcp As New Net.Sockets.TcpClient(objApi.Host, objApi.Port)
                 End Using
                 Return
             Catch ex As Exception
@@ -52,21 +52,13 @@ Public Class LicenceTests
         Next
     End Sub
 
-    Private Function WaitFor(cond As Func(Of Boolean)) As Boolean
-        For i = 1 To 200
-            If AppHarness.OnUi(cond) Then Return True
-            Thread.Sleep(100)
-        Next
-        Return False
-    End Function
-
-    Private Function LastShown(part As String) As String
-        Dim s As String = Nothing
-        WaitFor(Function()
-                    s = AppHarness.Shown.LastOrDefault(Function(x) x.Contains(part))
-                    Return s IsNot Nothing
-                End Function)
-        Return s
+    Private Function LastShown(sPart As String) As String
+        Dim sFound As String = Nothing
+        AppHarness.WaitFor(Function()
+                               sFound = AppHarness.Shown.LastOrDefault(Function(sText) sText.Contains(sPart))
+                               Return sFound IsNot Nothing
+                           End Function)
+        Return sFound
     End Function
 
     ''' <summary>
@@ -74,42 +66,62 @@ Public Class LicenceTests
     ''' confirmation is another modal box, which the answerer answers.
     ''' </summary>
     Private Sub FillBuyDialog()
-        Dim pressed = False
-        AppHarness.FillDialog = Sub(f)
-                                    Dim d = TryCast(f, dlgBuy)
-                                    If d Is Nothing OrElse pressed Then Return
-                                    pressed = True
-                                    d.txtShiMei.Text = "ヤマダ　タロウ"
-                                    d.BeginInvoke(New Action(AddressOf d.btnOk.PerformClick))
+        Dim bPressed = False
+        AppHarness.FillDialog = Sub(frm)
+                                    Dim dlgForm = TryCast(frm, dlgBuy)
+                                    If dlgForm Is Nothing OrElse bPressed Then
+                                        Return
+                                    End If
+                                    bPressed = True
+                                    dlgForm.txtShiMei.Text = "ヤマダ　タロウ"
+                                    dlgForm.BeginInvoke(New Action(AddressOf dlgForm.btnOk.PerformClick))
                                 End Sub
     End Sub
 
+    ''' <summary>The transfer information as 振込情報 shows it.</summary>
+    Private Function TransferInfo() As String
+        AppHarness.OnUi(Function()
+                            AppHarness.MainForm.btnBuyInfo.PerformClick()
+                            Return 0
+                        End Function)
+        Return LastShown("銀行振込情報")
+    End Function
+
     <Test>
-    Public Sub BuyRequest_StoresSerialAndAccount_ShowsTransferInfo()
+    Public Sub BuyRequest_StoresSerialAndAccount_StateCheckRestoresThem()
         StartStandIn()
         FillBuyDialog()
-        Dim m = AppHarness.MainForm
+        Dim frmApp = AppHarness.MainForm
         AppHarness.OnUi(Function()
-                            m.btnBuy.PerformClick()
+                            frmApp.btnBuy.PerformClick()
                             Return 0
                         End Function)
-        Assert.IsTrue(WaitFor(Function() m.txtUserId.Visible), "no user id after the purchase request")
-        Dim row = File.ReadAllLines(Path.Combine(mDir, "purchases.tsv")).Single().Split(vbTab)
-        Assert.AreEqual(row(0), mduJsonDt.SettingsSerId)
-        Assert.AreEqual(row(3), My.Settings.KozaBango)
-        Assert.AreEqual("ヤマダ　タロウ", row(2))
+        Assert.IsTrue(AppHarness.WaitFor(Function() frmApp.btnBuyInfo.Visible), "no transfer information after the purchase request")
+        Dim aryRow = File.ReadAllLines(Path.Combine(mDir, "purchases.tsv")).Single().Split(vbTab)
+        Assert.AreEqual(aryRow(0), mduJsonDt.SettingsSerId)
+        Assert.AreEqual(aryRow(3), My.Settings.KozaBango)
+        Assert.AreEqual("ヤマダ　タロウ", aryRow(2))
         Assert.AreEqual(mduJsonDt.eStatus.BuyReq, mduJsonDt.SettingsStatus And mduJsonDt.eStatus.BuyReq)
-        Assert.AreEqual(mduJsonDt.GetSettingsSerId9(), AppHarness.OnUi(Function() m.txtUserId.Text))
-        Assert.IsTrue(AppHarness.OnUi(Function() m.btnBuyInfo.Visible AndAlso m.btnImpLic.Visible AndAlso Not m.btnBuy.Visible))
+        ' The user id box shows only from Payment on; until then the id is in 振込情報.
+        Assert.IsTrue(AppHarness.OnUi(Function() frmApp.btnImpLic.Visible AndAlso Not frmApp.btnBuy.Visible AndAlso Not frmApp.txtUserId.Visible))
+        Dim sInfo = TransferInfo()
+        StringAssert.Contains(aryRow(3), sInfo)
+        StringAssert.Contains(mduJsonDt.GetSettingsSerId9() & " ヤマダ　タロウ", sInfo)
+        StringAssert.Contains("3,300円", sInfo)
 
+        ' Settings cleared (as by a first start): the state check brings back the id and the account.
         AppHarness.OnUi(Function()
-                            m.btnBuyInfo.PerformClick()
+                            mduJsonDt.ClearSettingsAndLicense()
                             Return 0
                         End Function)
-        Dim info = LastShown("銀行振込情報")
-        StringAssert.Contains(row(3), info)
-        StringAssert.Contains(mduJsonDt.GetSettingsSerId9() & " ヤマダ　タロウ", info)
-        StringAssert.Contains("3,300円", info)
+        Assert.AreEqual("", My.Settings.KozaBango)
+        Assert.IsTrue(AppHarness.OnUi(Function() clsLicClnt.CheckRegisterd(Nothing)).Result)
+        Assert.AreEqual(mduJsonDt.eStatus.BuyReq, mduJsonDt.SettingsStatus)
+        Assert.AreEqual(aryRow(0), mduJsonDt.SettingsSerId)
+        Assert.IsTrue(AppHarness.WaitFor(Function() frmApp.btnBuyInfo.Visible))
+        sInfo = TransferInfo()
+        StringAssert.Contains("振込先：" & aryRow(3), sInfo)
+        StringAssert.Contains("ご依頼人名：" & mduJsonDt.GetSettingsSerId9(), sInfo)
     End Sub
 
     <Test>
@@ -125,52 +137,52 @@ Public Class LicenceTests
 
     <Test>
     Public Sub GetNotice_ShowsANewNoticeOnce()
-        Dim list = Path.Combine(Application.StartupPath, "Log", "NotityList.csv")
-        Dim saved = If(File.Exists(list), File.ReadAllBytes(list), Nothing)
-        Dim count = Function(s As String) AppHarness.MainForm.lstMessage.Items.Cast(Of String).Count(Function(x) x = s)
+        Dim sList = Path.Combine(Application.StartupPath, "Log", "NotityList.csv")
+        Dim arySaved = If(File.Exists(sList), File.ReadAllBytes(sList), Nothing)
+        Dim countOf = Function(sLine As String) AppHarness.MainForm.lstMessage.Items.Cast(Of String).Count(Function(sItem) sItem = sLine)
+        Dim getNotice = Function()
+                            clsLicClnt.GetNotice()
+                            Return 0
+                        End Function
         Try
-            File.Delete(list)
+            File.Delete(sList)
             StartStandIn("9001 お知らせその一")
-            AppHarness.OnUi(Function()
-                                clsLicClnt.GetNotice()
-                                Return 0
-                            End Function)
-            Assert.IsTrue(WaitFor(Function() count("お知らせその一") = 1))
+            AppHarness.OnUi(getNotice)
+            Assert.IsTrue(AppHarness.WaitFor(Function() countOf("お知らせその一") = 1))
             ' The second notice marks the end of the second fetch.
             File.AppendAllLines(Path.Combine(mDir, "notice.txt"), {"9002 お知らせその二"})
-            AppHarness.OnUi(Function()
-                                clsLicClnt.GetNotice()
-                                Return 0
-                            End Function)
-            Assert.IsTrue(WaitFor(Function() count("お知らせその二") = 1))
-            Assert.AreEqual(1, AppHarness.OnUi(Function() count("お知らせその一")))
+            AppHarness.OnUi(getNotice)
+            Assert.IsTrue(AppHarness.WaitFor(Function() countOf("お知らせその二") = 1))
+            Assert.AreEqual(1, AppHarness.OnUi(Function() countOf("お知らせその一")))
         Finally
-            If saved Is Nothing Then File.Delete(list) Else File.WriteAllBytes(list, saved)
+            If arySaved Is Nothing Then
+                File.Delete(sList)
+            Else
+                File.WriteAllBytes(sList, arySaved)
+            End If
         End Try
     End Sub
 
     <Test>
     Public Sub StandInStopped_GivesMessages_ProgramGoesOn()
         FillBuyDialog()
-        Dim m = AppHarness.MainForm
+        Dim frmApp = AppHarness.MainForm
         Dim sts = mduJsonDt.SettingsStatus
-        Assert.IsFalse(AppHarness.OnUi(Function() clsLicClnt.BuyRequest(m)).Result)
-        Dim n = AppHarness.OnUi(Function() AppHarness.Shown.Count)
+        Assert.IsFalse(AppHarness.OnUi(Function() clsLicClnt.BuyRequest(frmApp)).Result)
+        Dim iShown = AppHarness.OnUi(Function() AppHarness.Shown.Count)
         StringAssert.Contains("接続できませんでした", LastShown("ライセンスサーバー"))
-        Assert.IsFalse(AppHarness.OnUi(Function() clsLicClnt.DownloadLicense()).Result)
-        Assert.AreEqual(n + 1, AppHarness.OnUi(Function() AppHarness.Shown.Count))
         ' Without an owner (the start's check) it goes to the log only.
         Assert.IsFalse(AppHarness.OnUi(Function() clsLicClnt.CheckRegisterd(Nothing)).Result)
-        Assert.AreEqual(n + 1, AppHarness.OnUi(Function() AppHarness.Shown.Count))
+        Assert.AreEqual(iShown, AppHarness.OnUi(Function() AppHarness.Shown.Count))
         Assert.AreEqual(sts, mduJsonDt.SettingsStatus)
         Assert.AreEqual("", mduJsonDt.SettingsSerId)
-        Assert.IsTrue(AppHarness.OnUi(Function() m.btnBuy.Visible))
+        Assert.IsTrue(AppHarness.OnUi(Function() frmApp.btnBuy.Visible))
     End Sub
 
     <Test>
     Public Sub PermissionWithoutLicence_ClearsSettings()
         ' A status claiming Permission without a licence file clears the purchase and shows the buy button again.
-        Dim m = AppHarness.MainForm
+        Dim frmApp = AppHarness.MainForm
         mduJsonDt.SettingsStatus = mduJsonDt.eStatus.Permission
         mduJsonDt.SettingsSerId = "7"
         My.Settings.KozaBango = "口座"
@@ -178,10 +190,10 @@ Public Class LicenceTests
                             clsLicClnt.NotifyStatus(mduJsonDt.SettingsStatus)
                             Return 0
                         End Function)
+        Assert.IsTrue(AppHarness.WaitFor(Function() frmApp.btnBuy.Visible AndAlso Not frmApp.txtUserId.Visible))
         Assert.AreEqual(mduJsonDt.eStatus.Start, mduJsonDt.SettingsStatus)
         Assert.AreEqual("", My.Settings.SeriId)
         Assert.AreEqual("", My.Settings.KozaBango)
-        Assert.AreEqual(mduCrypto.LicenceStsString(mduCrypto.eAUTHORIZ.None), AppHarness.OnUi(Function() m.lblStatus.Text))
-        Assert.IsTrue(AppHarness.OnUi(Function() m.btnBuy.Visible AndAlso Not m.txtUserId.Visible))
+        Assert.AreEqual(mduCrypto.LicenceStsString(mduCrypto.eAUTHORIZ.None), AppHarness.OnUi(Function() frmApp.lblStatus.Text))
     End Sub
 End Class

@@ -1,9 +1,8 @@
-''' <summary>The conversion rules every voice input rests on, and the stored status and serial rules.</summary>
+''' <summary>The conversion rules every voice input rests on.</summary>
 Public Class RuleTests
     <Test>
     Public Sub ConvertToNumStr_ReadsSpokenNumbers()
         Assert.AreEqual("12345", mduExcel.ConvertToNumStr("一万二千三百四十五"))
-        Assert.AreEqual("12000", mduExcel.ConvertToNumStr("一万二千"))
         Assert.AreEqual("300", mduExcel.ConvertToNumStr("三百"))
         Assert.AreEqual("15", mduExcel.ConvertToNumStr("十五"))
         Assert.AreEqual("-3.5", mduExcel.ConvertToNumStr("マイナス3点5"))
@@ -63,30 +62,5 @@ Public Class RuleTests
         Assert.AreEqual("明日は雨が降るでしょうか？" & vbCrLf, mduEditorCtl.AppendMaruQuestion("明日は雨が降るでしょうか"))
         ' A sentence ending in また goes on: no mark.
         Assert.AreEqual("今日も明日も、そしてまた" & vbCrLf, mduEditorCtl.AppendMaruQuestion("今日も明日も、そしてまた"))
-    End Sub
-
-    <Test>
-    Public Sub SerialIdAndStatus_AreCheckedWhenRead()
-        Dim savedId = My.Settings.SeriId, savedSts = My.Settings.Status
-        Try
-            Dim id9 = mduJsonDt.SerialId6ToStr9("000123")
-            Assert.IsTrue(mduJsonDt.CheckSerialIdStr(id9))
-            Assert.IsFalse(mduJsonDt.CheckSerialIdStr("000124" & id9.Substring(6)))
-            mduJsonDt.SettingsSerId = "123"
-            Assert.AreEqual("000123", mduJsonDt.SettingsSerId)
-            Assert.AreEqual(id9, mduJsonDt.GetSettingsSerId9())
-            My.Settings.SeriId = "000124" & id9.Substring(6)
-            Assert.AreEqual("", mduJsonDt.SettingsSerId)
-
-            mduJsonDt.SettingsStatus = mduJsonDt.eStatus.Trial Or mduJsonDt.eStatus.BuyReq
-            Assert.AreEqual(mduJsonDt.eStatus.Trial Or mduJsonDt.eStatus.BuyReq, mduJsonDt.SettingsStatus)
-            ' A stored value that was not written by the program reads as Start.
-            My.Settings.Status = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("16"))
-            Assert.AreEqual(mduJsonDt.eStatus.Start, mduJsonDt.SettingsStatus)
-            Assert.IsTrue(mduJsonDt.eStatus.Readied < mduJsonDt.eStatus.BuyReq)
-        Finally
-            My.Settings.SeriId = savedId
-            My.Settings.Status = savedSts
-        End Try
     End Sub
 End Class

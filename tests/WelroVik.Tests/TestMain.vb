@@ -11,7 +11,9 @@ Imports NUnit.Framework.Internal
 Public Module TestMain
     Private Class Listener
         Implements ITestListener
-        Public Passed, Failed, Skipped As Integer
+        Public Passed As Integer
+        Public Failed As Integer
+        Public Skipped As Integer
         ' NUnit captures Console while a test runs, so results go to the stream saved at start.
         Public ReadOnly Out As IO.TextWriter = Console.Out
         Public Sub TestStarted(test As ITest) Implements ITestListener.TestStarted
@@ -40,11 +42,11 @@ Public Module TestMain
     Private Class NameFilter
         Inherits TestFilter
         Private ReadOnly mNames As String()
-        Public Sub New(names As String())
-            mNames = names
+        Public Sub New(aryName As String())
+            mNames = aryName
         End Sub
         Public Overrides Function Match(test As ITest) As Boolean
-            Return Not test.IsSuite AndAlso mNames.Any(Function(n) test.FullName.Contains(n))
+            Return Not test.IsSuite AndAlso mNames.Any(Function(sName) test.FullName.Contains(sName))
         End Function
         Public Overrides Function AddToXml(parentNode As TNode, recursive As Boolean) As TNode
             Return parentNode
@@ -52,12 +54,12 @@ Public Module TestMain
     End Class
 
     Public Function Main(args As String()) As Integer
-        Dim runner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
-        runner.Load(Assembly.GetExecutingAssembly(), New Dictionary(Of String, Object))
-        Dim listener As New Listener
-        Dim filter As ITestFilter = If(args.Length = 0, TestFilter.Empty, New NameFilter(args))
-        runner.Run(listener, filter)
-        Console.WriteLine(String.Format("{0} passed, {1} failed, {2} skipped", listener.Passed, listener.Failed, listener.Skipped))
-        Return If(listener.Failed = 0 AndAlso listener.Passed > 0, 0, 1)
+        Dim objRunner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
+        objRunner.Load(Assembly.GetExecutingAssembly(), New Dictionary(Of String, Object))
+        Dim objListener As New Listener
+        Dim objFilter As ITestFilter = If(args.Length = 0, TestFilter.Empty, New NameFilter(args))
+        objRunner.Run(objListener, objFilter)
+        Console.WriteLine(String.Format("{0} passed, {1} failed, {2} skipped", objListener.Passed, objListener.Failed, objListener.Skipped))
+        Return If(objListener.Failed = 0 AndAlso objListener.Passed > 0, 0, 1)
     End Function
 End Module

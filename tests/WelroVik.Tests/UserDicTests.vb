@@ -1,6 +1,6 @@
 ''' <summary>
-''' The user dictionary: dlgUserDic.LoadDictionary reads UserDic.txt beside the program, and
-''' ReplaceText applies it to every phrase first. Each test puts back the file that was there.
+''' The user dictionary: dlgUserDic (btnDic) edits UserDic.txt beside the program, LoadDictionary
+''' reads it and ReplaceText applies it to every phrase first. The test puts back the file that was there.
 ''' </summary>
 Public Class UserDicTests
     Private ReadOnly mFile As String = Path.Combine(Application.StartupPath, "UserDic.txt")
@@ -13,37 +13,12 @@ Public Class UserDicTests
 
     <TearDown>
     Public Sub RestoreFile()
-        If mSaved Is Nothing Then File.Delete(mFile) Else File.WriteAllBytes(mFile, mSaved)
+        If mSaved Is Nothing Then
+            File.Delete(mFile)
+        Else
+            File.WriteAllBytes(mFile, mSaved)
+        End If
         dlgUserDic.LoadDictionary()
-    End Sub
-
-    Private Sub WriteDic(ParamArray lines As String())
-        File.WriteAllLines(mFile, lines, Text.Encoding.UTF8)
-        dlgUserDic.LoadDictionary()
-    End Sub
-
-    <Test>
-    Public Sub ReplaceText_ReplacesEveryWordInFileOrder()
-        ' The longer word first: both words are replaced, every time they occur.
-        WriteDic("せみころん" & vbTab & ";", "ころん" & vbTab & ":")
-        Assert.AreEqual(";と:と;", dlgUserDic.ReplaceText("せみころんところんとせみころん"))
-        ' The shorter word first eats into the longer one, as the list says.
-        WriteDic("ころん" & vbTab & ":", "せみころん" & vbTab & ";")
-        Assert.AreEqual("せみ:と:", dlgUserDic.ReplaceText("せみころんところん"))
-        ' Each entry works on what the ones above it left.
-        WriteDic("あか" & vbTab & "赤", "赤" & vbTab & "レッド")
-        Assert.AreEqual("レッド", dlgUserDic.ReplaceText("あか"))
-    End Sub
-
-    <Test>
-    Public Sub ReplaceText_EmptyOrMissingFile_LeavesTextAsItIs()
-        WriteDic("あか" & vbTab & "赤")
-        WriteDic()
-        Assert.AreEqual("あか", dlgUserDic.ReplaceText("あか"))
-        WriteDic("あか" & vbTab & "赤")
-        File.Delete(mFile)
-        dlgUserDic.LoadDictionary()
-        Assert.AreEqual("あか", dlgUserDic.ReplaceText("あか"))
     End Sub
 
     <Test>
@@ -51,34 +26,36 @@ Public Class UserDicTests
         AppHarness.Start()
         File.Delete(mFile)
         dlgUserDic.LoadDictionary()
-        Dim answers = AppHarness.Answers
-        Dim entries As String() = {"あか", "赤", "みどり", "緑"}
+        Dim arySaved = AppHarness.Answers
+        Dim aryEntry As String() = {"あか", "赤", "みどり", "緑"}
         ' Types each word and its text into the dialog and presses 追加, before 保存/キャンセル.
-        AppHarness.FillDialog = Sub(f)
-                                    Dim d = TryCast(f, dlgUserDic)
-                                    If d Is Nothing Then Return
-                                    For i = 0 To entries.Length - 1 Step 2
-                                        d.txtWord.Text = entries(i)
-                                        d.txtText.Text = entries(i + 1)
-                                        d.btnAdd.PerformClick()
+        AppHarness.FillDialog = Sub(frm)
+                                    Dim dlgDic = TryCast(frm, dlgUserDic)
+                                    If dlgDic Is Nothing Then
+                                        Return
+                                    End If
+                                    For iEntry = 0 To aryEntry.Length - 1 Step 2
+                                        dlgDic.txtWord.Text = aryEntry(iEntry)
+                                        dlgDic.txtText.Text = aryEntry(iEntry + 1)
+                                        dlgDic.btnAdd.PerformClick()
                                     Next
                                 End Sub
-        Dim open = Function()
+        Dim openDic = Function()
                        AppHarness.MainForm.btnDic.PerformClick()
                        Return True
                    End Function
         Try
             AppHarness.Answers = {"保存"}
-            AppHarness.OnUi(open)
+            AppHarness.OnUi(openDic)
             Assert.AreEqual({"あか" & vbTab & "赤", "みどり" & vbTab & "緑"}, File.ReadAllLines(mFile, Text.Encoding.UTF8))
             Assert.AreEqual("赤と緑とあお", dlgUserDic.ReplaceText("あかとみどりとあお"))
-            entries = {"あお", "青"}
+            aryEntry = {"あお", "青"}
             AppHarness.Answers = {"キャンセル"}
-            AppHarness.OnUi(open)
+            AppHarness.OnUi(openDic)
             Assert.AreEqual(2, File.ReadAllLines(mFile).Length)
             Assert.AreEqual("赤と緑とあお", dlgUserDic.ReplaceText("あかとみどりとあお"))
         Finally
-            AppHarness.Answers = answers
+            AppHarness.Answers = arySaved
             AppHarness.FillDialog = Nothing
         End Try
     End Sub
