@@ -6,12 +6,14 @@ Namespace My
         ''' takes the config's value.
         ''' </summary>
         Private Sub MySettings_SettingsLoaded(sender As Object, e As System.Configuration.SettingsLoadedEventArgs) Handles Me.SettingsLoaded
-            Dim cfg = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
-            If Not IO.File.Exists(cfg) Then Return
-            For Each s In XDocument.Load(cfg).<configuration>.<userSettings>.<WelroVik.My.MySettings>.<setting>
-                Dim p = Me.Properties(s.@name)
-                If p IsNot Nothing AndAlso CStr(Me(p.Name)) = CStr(p.DefaultValue) Then
-                    Me(p.Name) = Convert.ChangeType(s.<value>.Value, p.PropertyType)
+            Dim sConfig As String = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
+            If Not IO.File.Exists(sConfig) Then
+                Return
+            End If
+            For Each xmlSetting In XDocument.Load(sConfig).<configuration>.<userSettings>.<WelroVik.My.MySettings>.<setting>
+                Dim objProp = Me.Properties(xmlSetting.@name)
+                If objProp IsNot Nothing AndAlso CStr(Me(objProp.Name)) = CStr(objProp.DefaultValue) Then
+                    Me(objProp.Name) = Convert.ChangeType(xmlSetting.<value>.Value, objProp.PropertyType)
                 End If
             Next
         End Sub
@@ -21,8 +23,8 @@ Namespace My
         ''' Upgrade or Reload; setting each to its own value just before a Save keeps it.
         ''' </summary>
         Private Sub MySettings_SettingsSaving(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
-            For Each p As System.Configuration.SettingsProperty In Me.Properties
-                Me(p.Name) = Me(p.Name)
+            For Each objProp As System.Configuration.SettingsProperty In Me.Properties
+                Me(objProp.Name) = Me(objProp.Name)
             Next
         End Sub
     End Class

@@ -33,20 +33,20 @@ Module CScript
             Console.WriteLine("次のコマンドは見つかりませんでした: " & cmdLine)
             Return 1
         End If
-        Dim para = words.Where(Function(w) w.Contains("=")).ToDictionary(Function(w) w.Substring(0, w.IndexOf("=")).ToLowerInvariant(), Function(w) w.Substring(w.IndexOf("=") + 1))
+        Dim para = words.Where(Function(sWord) sWord.Contains("=")).ToDictionary(Function(sWord) sWord.Substring(0, sWord.IndexOf("=")).ToLowerInvariant(), Function(sWord) sWord.Substring(sWord.IndexOf("=") + 1))
         Dim listFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "urlacl.txt")
-        Dim list = If(File.Exists(listFile), File.ReadAllLines(listFile).Where(Function(l) l <> "").ToList(), New List(Of String))
+        Dim list = If(File.Exists(listFile), File.ReadAllLines(listFile).Where(Function(sLine) sLine <> "").ToList(), New List(Of String))
         Dim url = If(para.ContainsKey("url"), para("url"), "")
-        Dim found = list.FindIndex(Function(l) l.Split(vbTab)(0).Equals(url, StringComparison.OrdinalIgnoreCase))
+        Dim found = list.FindIndex(Function(sLine) sLine.Split(vbTab)(0).Equals(url, StringComparison.OrdinalIgnoreCase))
         Select Case words(1).ToLower()
             Case "show"
                 Console.WriteLine()
                 Console.WriteLine("URL 予約:")
                 Console.WriteLine("-----------------")
-                For Each l In list
+                For Each sLine In list
                     Console.WriteLine()
-                    Console.WriteLine("    URL : " & l.Split(vbTab)(0))
-                    Console.WriteLine("    ユーザー: " & l.Split(vbTab)(1))
+                    Console.WriteLine("    URL : " & sLine.Split(vbTab)(0))
+                    Console.WriteLine("    ユーザー: " & sLine.Split(vbTab)(1))
                     Console.WriteLine("        :許可: 全登録")
                 Next
                 Console.WriteLine()

@@ -28,9 +28,9 @@ Module LicenseServer
             Catch ex As Exception
                 ans = New JObject From {{"exception", ex.Message}}
             End Try
-            Dim b = Encoding.UTF8.GetBytes(ans.ToString())
+            Dim aryBody = Encoding.UTF8.GetBytes(ans.ToString())
             ctx.Response.ContentType = "application/json; charset=utf-8"
-            ctx.Response.OutputStream.Write(b, 0, b.Length)
+            ctx.Response.OutputStream.Write(aryBody, 0, aryBody.Length)
             ctx.Response.Close()
         Loop
     End Function
@@ -39,8 +39,8 @@ Module LicenseServer
     Private Function Answer(req As JObject, noticeFile As String) As JObject
         Dim method = CStr(req("method"))
         Dim pc = CStr(req("users")(0)("pc_code"))
-        Dim rows = If(File.Exists(cFILE), File.ReadAllLines(cFILE), New String() {}).Select(Function(l) l.Split(vbTab)).ToList()
-        Dim mine = rows.LastOrDefault(Function(r) r(1) = pc)
+        Dim rows = If(File.Exists(cFILE), File.ReadAllLines(cFILE), New String() {}).Select(Function(sLine) sLine.Split(vbTab)).ToList()
+        Dim mine = rows.LastOrDefault(Function(aryRow) aryRow(1) = pc)
         Dim ans As New JObject From {{"method", method}}
         Select Case method
             Case "buy"
