@@ -2,7 +2,7 @@
 ' "Excel.Application"; stubs/GetObject hands it out). Only the members mduExcel calls exist.
 ' The workbook is one UTF-8 text file whose path is in the environment variable
 ' WELROVIK_EXCEL_BOOK. It is read when an Application is made (each GetObject) and written back
-' after each change. One entry a line, fields separated by one TAB, # starts a comment:
+' after each change. One entry a line, fields separated by one TAB:
 '   saved     2026/12/01 10:00:00   last save time (BuiltinDocumentProperties("Last save time"))
 '   window    normal | minimized    read by the user32 stand-in (FindWindow, IsIconic)
 '   sheet     Sheet1                the active sheet's name
@@ -14,7 +14,7 @@
 '   format    A1  NumberFormatLocal (missing: G/標準)
 '   unlocked  A1                    cells are locked unless listed
 '   shape     name  kind  geometry  weight  rgb  fill  begin-arrowhead  end-arrowhead
-'             kind polyline: geometry x,y x,y ...; kind an AutoShape type (9 oval): left,top,width,height
+'             kind polyline: geometry x,y x,y ...; kind 9 (oval): left,top,width,height
 '   macro     Name  text            Run returns the text, {0} in it replaced by the argument
 '   ran       Name  argument        appended by Run
 ' Columns are 48 points wide and rows 18 points high.
@@ -31,7 +31,6 @@ Public Class Application
     Friend Protect As Boolean
     Friend Active As String = "A1"
     Friend Sel As String
-    Friend ReadOnly Comments As New List(Of String)
     Friend ReadOnly Merges As New List(Of String)
     Friend ReadOnly Ran As New List(Of String)
     Friend ReadOnly Cells As New SortedDictionary(Of Long, String)
@@ -71,15 +70,13 @@ Public Class Application
                     Macros(aryField(1)) = aryField(2)
                 Case "ran"
                     Ran.Add(sLine)
-                Case Else
-                    If sLine.StartsWith("#") Then Comments.Add(sLine)
             End Select
         Next
     End Sub
 
     ''' <summary>Writes the workbook back to its file.</summary>
     Friend Sub Save()
-        Dim lstOut As New List(Of String)(Comments)
+        Dim lstOut As New List(Of String)
         If Saved IsNot Nothing Then lstOut.Add("saved" & vbTab & Saved)
         lstOut.Add("window" & vbTab & Window)
         lstOut.Add("sheet" & vbTab & SheetName)
@@ -152,9 +149,9 @@ Public Class Workbook
             Return IO.Path.GetFullPath(mApp.Path)
         End Get
     End Property
-    ''' <summary>Only "Last save time", which a book never saved does not have.</summary>
+    ''' <summary>mduExcel asks only for "Last save time", which a book never saved does not have.</summary>
     Public Function BuiltinDocumentProperties(name As String) As DocumentProperty
-        If name <> "Last save time" OrElse mApp.Saved Is Nothing Then
+        If mApp.Saved Is Nothing Then
             Throw New COMException("Automation error", &H80004005)
         End If
         Return New DocumentProperty With {.Value = Date.ParseExact(mApp.Saved, "yyyy/MM/dd HH:mm:ss", Application.Inv)}
@@ -185,10 +182,10 @@ Public Class Worksheet
             Return New Range(mApp, row, column, row, column)
         End Get
     End Property
-    ''' <summary>"B5" or "B5:C6" ($ signs allowed).</summary>
+    ''' <summary>"B5" or "B5:C6", in capitals.</summary>
     Public ReadOnly Property Range(address As String) As Range
         Get
-            Dim objMatch As Match = Regex.Match(address.Replace("$", "").ToUpper(), "^([A-Z]{1,3})([0-9]+)(?::([A-Z]{1,3})([0-9]+))?$")
+            Dim objMatch As Match = Regex.Match(address, "^([A-Z]{1,3})([0-9]+)(?::([A-Z]{1,3})([0-9]+))?$")
             If Not objMatch.Success Then Throw Application.Fail("Exception from HRESULT: 0x800A03EC")
             Dim iCol1 As Integer = 0
             Dim iCol2 As Integer = 0
@@ -343,9 +340,9 @@ Public Class Range
             Return Me
         End Get
     End Property
-    ''' <summary>Selects the range (a single cell: its merge area); its top-left becomes active.</summary>
+    ''' <summary>Selects the cell's merge area (mduExcel selects single cells only); its top-left becomes active.</summary>
     Public Sub [Select]()
-        Dim objRng As Range = If(R1 = R2 AndAlso C1 = C2, MergeArea, Me)
+        Dim objRng As Range = MergeArea
         mApp.Active = Application.Addr(objRng.Key)
         mApp.Sel = objRng.Address
         mApp.Save()
@@ -377,8 +374,9 @@ Public Class Shapes
         Next
         Return Add("Freeform", "polyline", String.Join(" ", lstPoint))
     End Function
+    ''' <summary>mduExcel adds only ovals (type 9).</summary>
     Public Function AddShape(type As Integer, left As Single, top As Single, width As Single, height As Single) As Shape
-        Return Add(If(type = 9, "Oval", "AutoShape"), type.ToString(), String.Join(",", {left, top, width, height}.Select(AddressOf Shape.Num)))
+        Return Add("Oval", type.ToString(), String.Join(",", {left, top, width, height}.Select(AddressOf Shape.Num)))
     End Function
     Private Function Add(name As String, kind As String, geometry As String) As Shape
         ' Excel's defaults: 0.75 pt line in the theme's blue, filled, no arrowheads.

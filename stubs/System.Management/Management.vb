@@ -32,7 +32,8 @@ Namespace System.Management
                         "Version", Read(sDmiDir & "board_version"), "SerialNumber", Read(sDmiDir & "board_serial"))}
                 Case "win32_logicaldisktopartition"
                     Return RootPartition()
-                Case "win32_physicalmedia"
+                Case Else
+                    ' win32_physicalmedia, the last of the four queries mduSysInfo makes.
                     Dim lstOut As New List(Of ManagementObject)
                     Dim lstDisk As List(Of String) = PhysicalDisks()
                     For iDisk As Integer = 0 To lstDisk.Count - 1
@@ -42,7 +43,6 @@ Namespace System.Management
                     Next
                     Return lstOut
             End Select
-            Throw New NotImplementedException("WMI class " & mClass)
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
