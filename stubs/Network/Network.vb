@@ -1,9 +1,9 @@
 ' Stand-in for the Visual Basic run-time's My.Computer.Network, compiled into the Mono build only
 ' (see WelroVik.vbproj). Mono's run-time library never raises NetworkAvailabilityChanged. This
 ' gives My.Computer.Network with that event alone, worked out from Mono's NetworkChange events
-' (NetworkAvailabilityChanged when the cards go down; on the way up only NetworkAddressChanged,
-' after which GetIsNetworkAvailable() answers) and raised, only when the availability changes,
-' on the thread that joined it.
+' (NetworkAvailabilityChanged; where a card comes back with only NetworkAddressChanged,
+' GetIsNetworkAvailable() answers) and raised, only when the availability changes, on the thread
+' that joined it.
 Imports System.Net.NetworkInformation
 Imports System.Threading
 
