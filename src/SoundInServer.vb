@@ -213,17 +213,30 @@ Public Class SoundInServer
     Private Shared Async Sub ProcessReceivedMessage(socket As WebSocket, onMessage As Action(Of String))
         Dim buffer As Byte() = New Byte(1024 - 1) {}
         Dim segment As New ArraySegment(Of Byte)(buffer)
+        Dim msData As New MemoryStream()
 
-        While socket.State = WebSocketState.Open
-            Dim result As WebSocketReceiveResult = Await socket.ReceiveAsync(segment, CancellationToken.None)
+        Try
+            While socket.State = WebSocketState.Open
+                Dim result As WebSocketReceiveResult = Await socket.ReceiveAsync(segment, CancellationToken.None)
 
-            If result.MessageType = WebSocketMessageType.Text Then
-                Dim data As Byte() = New Byte(result.Count - 1) {}
-                Array.Copy(buffer, data, data.Length)
-                Dim message As String = Encoding.UTF8.GetString(data)
-                onMessage(message)
+                If result.MessageType = WebSocketMessageType.Text Then
+                    ' A message longer than the buffer comes in several parts; it is decoded once whole.
+                    msData.Write(buffer, 0, result.Count)
+                    If result.EndOfMessage Then
+                        Dim message As String = Encoding.UTF8.GetString(msData.ToArray())
+                        msData.SetLength(0)
+                        onMessage(message)
+                    End If
+                End If
+            End While
+            If socket.State = WebSocketState.CloseReceived Then
+                Await socket.CloseOutputAsync(WebSocketCloseStatus.NormalClosure, "", CancellationToken.None)
             End If
-        End While
+        Catch ex As WebSocketException
+            ' The client went away without closing; the connection just ends.
+        Finally
+            socket.Dispose()
+        End Try
     End Sub
 
     Private Shared Sub ReturnInternalError(httpResponse As HttpListenerResponse, cause As Exception)

@@ -272,6 +272,7 @@ Public Class frmMain
                         Dim prs = Process.Start("ESTARTsetup_insidetype_.exe", "/S CID_PLACEHOLDER CID_PLACEHOLDER__soft """" 0")
                         prs.WaitForExit()
                     Catch ex As Exception
+                        WriteErr("exception frmMain.InstallEStart: {0}", ex.Message)
                     End Try
                 End If
             End Using
@@ -444,7 +445,7 @@ Public Class frmMain
         If My.Settings.RestartHttp Then
             Try
                 ' Stop, start and the browser restart run on a worker thread with short pauses
-                ' between them. Failures are ignored, and the message below appears only on
+                ' between them. Failures are logged, and the message below appears only on
                 ' success.
                 Await Task.Run(Sub()
                                    server.Stop()
@@ -456,7 +457,7 @@ Public Class frmMain
                                End Sub)
                 OnClntMsg("httpサーバーを再起動しました")
             Catch ex As Exception
-
+                WriteErr("exception frmMain.RestartHttp: {0}", ex.Message)
             End Try
         End If
     End Function

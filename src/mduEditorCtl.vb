@@ -5,6 +5,7 @@ Module mduEditorCtl
     Public gCmdArg1 As String = ""
     Public gStatusArg2 As Integer? = Nothing
     Private Const WM_PASTE As Integer = &H302 'paste
+    Private Const GW_OWNER As Integer = 4 'owner window
     Public Const cEDITOR_MODE As String = "editor"
     Public Const cFIX_STATUS As String = "status:"
     Public Function GetCmgArg1() As String
@@ -45,7 +46,7 @@ Module mduEditorCtl
         Else
             Dim hTeraPad As IntPtr = FindWindow("TTeraPadMainForm", Nothing)
             If hTeraPad <> IntPtr.Zero Then
-                Dim hTmpTera As IntPtr = GetWindow(hTeraPad, 2)
+                Dim hTmpTera As IntPtr = GetWindow(hTeraPad, GW_OWNER)
                 If hTmpTera <> IntPtr.Zero AndAlso IsIconic(hTmpTera) = True Then
                     Return "TeraPadが最小化されています"
                 End If

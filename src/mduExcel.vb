@@ -406,9 +406,9 @@ Module mduExcel
         macroName = macroName.Replace(" ", "")
         Dim para As String = ""
         Dim res As String = ""
-        If My.Settings.macroName1.Length > 0 AndAlso macroName.IndexOf(My.Settings.macroName1) = 0 Then
-            If macroName = My.Settings.macroName1 Then
-                res = RunMacroSub(macroName)
+        If My.Settings.macroName1.Length > 0 AndAlso macroName.ToUpper().IndexOf(My.Settings.macroName1) = 0 Then
+            If macroName.ToUpper() = My.Settings.macroName1 Then
+                res = RunMacroSub(My.Settings.macroName1)
             ElseIf macroName.Length > My.Settings.macroName1.Length Then
                 para = macroName.Substring(My.Settings.macroName1.Length).Trim
                 If My.Settings.macroParaNum1 Then
@@ -418,9 +418,9 @@ Module mduExcel
                 End If
                 res = RunMacroSub(My.Settings.macroName1, para)
             End If
-        ElseIf My.Settings.macroName2.Length > 0 AndAlso macroName.IndexOf(My.Settings.macroName2) = 0 Then
-            If macroName = My.Settings.macroName2 Then
-                res = RunMacroSub(macroName)
+        ElseIf My.Settings.macroName2.Length > 0 AndAlso macroName.ToUpper().IndexOf(My.Settings.macroName2) = 0 Then
+            If macroName.ToUpper() = My.Settings.macroName2 Then
+                res = RunMacroSub(My.Settings.macroName2)
             ElseIf macroName.Length > My.Settings.macroName2.Length Then
                 para = macroName.Substring(My.Settings.macroName2.Length).Trim
                 If My.Settings.macroParaNum2 Then
@@ -1647,6 +1647,7 @@ Module mduExcel
                         End If
                         voiceGuide &= ","
                         If GuideColumnInt() >= 1 Then
+                            MRComObject(objCell)
                             objCell = objSheet.Cells(rowId, GuideColumnInt())
                             voiceGuide &= objCell.Value
                         Else

@@ -74,7 +74,7 @@ Public Module mduLog
             If IO.File.Exists(mPath & cNOTIFY_CSV) Then
                 Dim nlines() As String = IO.File.ReadAllLines(mPath & cNOTIFY_CSV, System.Text.Encoding.UTF8)
                 For Each sline As String In nlines
-                    Dim col() As String = sline.Split(vbTab)
+                    Dim col() As String = sline.Split(vbTab.ToCharArray(), 2)
                     Dim newLine As New cNotice(col)
                     lstItems.Add(newLine)
                 Next

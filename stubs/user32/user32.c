@@ -6,7 +6,7 @@
  *           its caption is "<file name> - Excel"; minimized when the workbook holds the line
  *           "window<TAB>minimized" (the rest of the workbook belongs to stubs/Excel).
  *   Notepad (class "Notepad", child "Edit")                while WELROVIK_NOTEPAD_FILE exists;
- *   TeraPad (class "TTeraPadMainForm", GetWindow(,2), child "TEditor")
+ *   TeraPad (class "TTeraPadMainForm", owner GetWindow(,4), child "TEditor")
  *                                                           while WELROVIK_TERAPAD_FILE exists.
  *   An editor is minimized when "<document>.window" holds "minimized".
  * WM_PASTE to an editor's child appends the X clipboard (read with `xclip -o -selection
@@ -62,7 +62,7 @@ intptr_t FindWindowEx(intptr_t hWndParent, intptr_t hWndChildAfter, const char *
 
 intptr_t GetWindow(intptr_t hWnd, int wCmd)
 {
-    return (hWnd == H_TERAPAD && wCmd == 2 && document_of(hWnd)) ? H_TERAPAD_WINDOW : 0;
+    return (hWnd == H_TERAPAD && wCmd == 4 && document_of(hWnd)) ? H_TERAPAD_WINDOW : 0;
 }
 
 int IsIconic(intptr_t hWnd)

@@ -169,6 +169,10 @@ Public Class ExcelTests
             Assert.AreEqual("", Entry("ran", "集計"))
             Assert.AreEqual("集計しました3", Say("集計 三"))
             Assert.AreEqual("ran" & vbTab & "集計" & vbTab & "3", File.ReadAllLines(mBook).Last())
+            ' A name stored in capitals runs when recognised in small letters.
+            Add("macro|CALC|計算しました{0}")
+            My.Settings.macroName1 = "CALC"
+            Assert.AreEqual("計算しました", Say("calc"))
             ' A macro the book does not hold fails in Excel.
             My.Settings.macroName1 = "合計"
             Assert.AreEqual(mduExcel.cER_EXCEL_CTRL, Say("合計"))
