@@ -9,7 +9,7 @@ Imports System.Net.WebSockets
 Imports System.Threading
 
 Public Class SoundInServer
-    Public Const cSREVER_PORT As String = "8089"
+    Public Const cSERVER_PORT As String = "8089"
 
     Private Const cRECOG_ERR As String = "Speech recognition error :"
 
@@ -22,9 +22,9 @@ Public Class SoundInServer
 
     Private Shared modeFlags As mduExcel.eMODE_FLAG = mduExcel.eMODE_FLAG.NumberOnly Or mduExcel.eMODE_FLAG.RemoveSpace
 
-    Private Shared u1 As Uri = New Uri(AppDomain.CurrentDomain.BaseDirectory) ' applicationDirectory
-    Private Shared u2 As Uri = New Uri(u1, PathWwwRoot)
-    Private Shared wwwroot As String = u2.LocalPath
+    Private Shared appDirUri As Uri = New Uri(AppDomain.CurrentDomain.BaseDirectory)
+    Private Shared wwwrootUri As Uri = New Uri(appDirUri, PathWwwRoot)
+    Private Shared wwwroot As String = wwwrootUri.LocalPath
 
     Sub New(ctl As Form)
         mCtrl = ctl
@@ -88,8 +88,8 @@ Public Class SoundInServer
             Notify("ブラウザー開始")
         End If
         Try
-            Dim local_path As String = ResolveLocalPath(relativePath)
-            Dim buffer As Byte() = File.ReadAllBytes(local_path)
+            Dim localPath As String = ResolveLocalPath(relativePath)
+            Dim buffer As Byte() = File.ReadAllBytes(localPath)
             httpResponse.StatusCode = HttpStatusCode.OK
             httpResponse.ContentType = "text/html; charset=UTF-8"
             httpResponse.Headers.Add("Cache-Control", "private")

@@ -22,7 +22,7 @@ Public Class clsBatch
     ''' </summary>
     Public Shared Function CheckHttpAlc() As Boolean
 
-        Dim isErr As Boolean = False
+        Dim bFound As Boolean = False
         ' Once OK is saved, later starts skip running the batch file.
         If My.Settings.UrlAlcOk <> cURL_ALC_OK Then
             ExecBatch(cBAT_LIST_ALC, "")
@@ -65,10 +65,10 @@ Public Class clsBatch
             Else
                 My.Settings.UrlAlcOk = cURL_ALC_OK
                 MessageBox.Show("httpサーバー機能が有効になりました。")
-                isErr = True
+                bFound = True
             End If
         End If
-        Return isErr
+        Return bFound
     End Function
 
     ''' <summary>
@@ -99,15 +99,15 @@ Public Class clsBatch
 
         ' Each stream is drained on its own thread so that neither full pipe stalls the batch
         ' file.
-        Dim tha As New Thread(AddressOf WaitingOutput)
-        Dim tha2 As New Thread(AddressOf WaitingErrout)
+        Dim thdOut As New Thread(AddressOf WaitingOutput)
+        Dim thdErr As New Thread(AddressOf WaitingErrout)
         Try
             mPro.Start()
-            tha2.Start()
-            tha.Start()
+            thdErr.Start()
+            thdOut.Start()
             ' Both joins must finish before Close, because the readers use mPro.
-            tha2.Join()
-            tha.Join()
+            thdErr.Join()
+            thdOut.Join()
         Catch ex As Exception
             ' If Start fails, mOutStr stays empty and the check reports the reservation as
             ' missing.

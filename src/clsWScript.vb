@@ -71,15 +71,15 @@ Public Class clsWScript
 
         ' Both streams are read to the end on their own threads so neither pipe can fill and stall
         ' the script. The joins make this method wait until the script closes its output.
-        Dim thdOUt As New Thread(AddressOf WaitingOutput)
+        Dim thdOut As New Thread(AddressOf WaitingOutput)
         Dim thdErr As New Thread(AddressOf WaitingErrout)
         Try
             ' プロセス実行と終了待ち
             mPro = Process.Start(psi)
             thdErr.Start()
-            thdOUt.Start()
+            thdOut.Start()
             thdErr.Join()
-            thdOUt.Join()
+            thdOut.Join()
 
         Catch ex As Exception
             mErrStr = ex.Message

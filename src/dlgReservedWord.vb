@@ -89,8 +89,8 @@ Public Class dlgReservedWord
 
     Private Sub ListBox1_DrawItem(sender As Object, e As DrawItemEventArgs) Handles ListBox1.DrawItem
         Dim targetBrush As Brush = Nothing
-        Dim bsh2 As Brush = Nothing
-        Dim bsh3 As Brush = Nothing
+        Dim wordBrush As Brush = Nothing
+        Dim commentBrush As Brush = Nothing
 
 
         e.DrawBackground()
@@ -118,12 +118,12 @@ Public Class dlgReservedWord
             Else
                 If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                     targetBrush = Brushes.White
-                    bsh2 = Brushes.White
-                    bsh3 = Brushes.White
+                    wordBrush = Brushes.White
+                    commentBrush = Brushes.White
                 Else
                     targetBrush = Brushes.Black
-                    bsh2 = Brushes.Green
-                    bsh3 = Brushes.Brown
+                    wordBrush = Brushes.Green
+                    commentBrush = Brushes.Brown
                 End If
                 e.Graphics.DrawString(wrd.pronun,
                                       e.Font,
@@ -132,12 +132,12 @@ Public Class dlgReservedWord
                                       e.Bounds.Y)
                 e.Graphics.DrawString(wrd.word,
                                       e.Font,
-                                      bsh2,
+                                      wordBrush,
                                       e.Bounds.X + e.Font.Size * 19,
                                       e.Bounds.Y)
                 e.Graphics.DrawString(wrd.comment,
                                       e.Font,
-                                      bsh3,
+                                      commentBrush,
                                       e.Bounds.X + e.Font.Size * 31,
                                       e.Bounds.Y)
             End If

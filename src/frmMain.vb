@@ -147,7 +147,7 @@ Public Class frmMain
         If Not My.Settings.ApiUri.IndexOf("https://vendor.example/sound/index") >= 0 Then
             Panel1.BackColor = Color.LightPink
         End If
-        Call GetCmgArg1()
+        Call GetCmdArg1()
         AddHandler Microsoft.Win32.SystemEvents.PowerModeChanged, Sub() OnPowerModeChange()
 
         gMainForm = Me

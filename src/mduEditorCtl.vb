@@ -8,7 +8,7 @@ Module mduEditorCtl
     Private Const GW_OWNER As Integer = 4 'owner window
     Public Const cEDITOR_MODE As String = "editor"
     Public Const cFIX_STATUS As String = "status:"
-    Public Function GetCmgArg1() As String
+    Public Function GetCmdArg1() As String
         Dim args As String() = Environment.GetCommandLineArgs()
         If args.Length >= 3 AndAlso args(2).ToLower.IndexOf(cFIX_STATUS) = 0 Then
             Dim status As String = args(2).Substring(cFIX_STATUS.Length)

@@ -21,7 +21,7 @@ Module mduExcel
         ''' sheet name is compared. Otherwise a different path, sheet or last save time counts as a
         ''' change, so saving the book also clears the history.
         ''' </summary>
-        Public Function SheetCanged(ByVal path As String, sheet As String, dLastSaveTime As DateTime) As Boolean
+        Public Function SheetChanged(ByVal path As String, sheet As String, dLastSaveTime As DateTime) As Boolean
             'return 値を正しく返すように修正
             If path = "" Then
                 If SheetName = sheet Then
@@ -359,9 +359,9 @@ Module mduExcel
     Private Const cWM_ACTIVATEAPP = &H1C
     Private Const cRPC_E_SERVERCALL_RETRYLATER As Integer = &H8001010A 'THE MENU IS OPEN.  Retry Later.
     Private Const cEXCEL_COM_EXCEPTION As Integer = -2146827284   '   COM Exceptionが発生した時。
-    Private Const cMENU_OPARATION As Integer = -2146777998        'メニュー実行中、セルを編集中。
+    Private Const cMENU_OPERATION As Integer = -2146777998        'メニュー実行中、セルを編集中。
     Public Const cER_NOT_FIND_EXCEL As String = "Excelが見つかりません"
-    Public Const cER_XL_MINIMAIZED As String = "Excelが最小化されています"
+    Public Const cER_XL_MINIMIZED As String = "Excelが最小化されています"
     Public Const cER_CELL_NOTSELECT As String = "セルが選択されていません"
     Public Const cER_EXCEL_CTRL As String = "エラーが発生しました。Excelシートが開かれているか確認して下さい。Excelに問題が無い場合は「聞き取り上手」を終了後、再起動して下さい。"
     Public Const cER_EXCEL_BUSY As String = "Excelでエラーが発生しました。セルを手作業で編集中やメニューを操作中の場合は操作を終了して下さい。"
@@ -653,7 +653,7 @@ Module mduExcel
                             WriteErr("exception mduExcel.SetCell 2: {0}, {1}", ex.Message, eStage)
                             If ex.HResult = cEXCEL_COM_EXCEPTION Then
                                 voiceGuide = cER_EXCEL_BUSY
-                            ElseIf ex.HResult = cMENU_OPARATION Then
+                            ElseIf ex.HResult = cMENU_OPERATION Then
                                 voiceGuide = cER_EXCEL_BUSY
                             Else
                                 voiceGuide = cER_EXCEL_CTRL
@@ -730,7 +730,7 @@ Module mduExcel
         Dim bClr As Boolean = False
         SyncLock mHistory
             If mHistory.Count > 0 Then
-                bClr = mHistory(mHistory.Count - 1).SheetCanged(path, sheet, dLastSaveTime)
+                bClr = mHistory(mHistory.Count - 1).SheetChanged(path, sheet, dLastSaveTime)
             End If
             If bClr Then
                 mHistory.Clear()
@@ -744,7 +744,7 @@ Module mduExcel
     ''' </summary>
     Private Function GetVarType(nFormat As String) As eVAR_TYPE
         Dim eTyp As eVAR_TYPE = eVAR_TYPE.Gen
-        Dim step_ As Integer = 0
+        Dim eStep As Integer = 0
         Try
             If nFormat = "G/標準" Then
                 Return eVAR_TYPE.Gen
@@ -770,17 +770,17 @@ Module mduExcel
             End If
 
             '２．指定された書式を元に適した入力に変換後
-            step_ = 1
+            eStep = 1
             '２＿１．書式が文字列以外の場合は、値としてＯｋ
             '        例：%表示の場合、0%で後ろに%が付く
             If nFormat.Length >= 2 AndAlso nFormat.Substring(nFormat.Length - 2) = "0%" Then
                 Return eVAR_TYPE.PerCent
             End If
 
-            step_ = 2
+            eStep = 2
             ' Formats containing "[$-" or ";@" skip the number tests and stay general.
             If nFormat.IndexOf("[$-") < 0 AndAlso nFormat.IndexOf(";@") < 0 Then
-                step_ = 3
+                eStep = 3
                 If nFormat.IndexOf("0_") >= 0 OrElse
                     nFormat.IndexOf("0.0") >= 0 OrElse
                     nFormat.IndexOf("#0") > 0 OrElse
@@ -795,7 +795,7 @@ Module mduExcel
             End If
 
         Catch ex As Exception
-            WriteErr("exception mduExcel.GetVarType : {0}, {1}", ex.Message, step_)
+            WriteErr("exception mduExcel.GetVarType : {0}, {1}", ex.Message, eStep)
         End Try
         Return eTyp
     End Function
@@ -1158,9 +1158,9 @@ Module mduExcel
             strBefore = bf.ToString
 
             eStep = 3
-            Dim num As Integer = strBefore.Length
+            Dim iLen As Integer = strBefore.Length
             Dim idx As Integer = 0
-            While idx < num
+            While idx < iLen
                 Dim ch As Integer = AscW(strBefore(idx))
                 'アルファベットの大文字だけ抽出
                 If &H41S <= ch AndAlso ch <= &H5AS Then
@@ -1182,16 +1182,16 @@ Module mduExcel
             ' off afterwards.
             If bRemoveSpace Then
                 strAfter += "  "
-                num = strAfter.Length
+                iLen = strAfter.Length
                 idx = 0
                 Dim bf2 As New Text.StringBuilder
-                Do While idx < num - 2
+                Do While idx < iLen - 2
                     Dim ch As Integer = AscW(strAfter(idx))
-                    Dim ch_ As Char = strAfter(idx + 1)
-                    Dim chi_ As Integer = AscW(strAfter(idx + 2))
+                    Dim chNext As Char = strAfter(idx + 1)
+                    Dim chAfter As Integer = AscW(strAfter(idx + 2))
                     bf2.Append(strAfter(idx) & "")
-                    If ch_ = " "c AndAlso &H21S <= ch AndAlso ch <= &H7ES AndAlso
-                           &H20S <= chi_ AndAlso chi_ <= &H7ES Then
+                    If chNext = " "c AndAlso &H21S <= ch AndAlso ch <= &H7ES AndAlso
+                           &H20S <= chAfter AndAlso chAfter <= &H7ES Then
                         idx += 1
                     End If
                     idx += 1
@@ -1232,7 +1232,7 @@ Module mduExcel
             Return cER_NOT_FIND_EXCEL
         End If
         If IsIconic(lXlHwnd) Then
-            Return cER_XL_MINIMAIZED
+            Return cER_XL_MINIMIZED
         End If
         Return ""
     End Function
@@ -1328,17 +1328,17 @@ Module mduExcel
 
                         Dim name As String = CInt(objRng.Row).ToString + "," + CInt(objRng.Column).ToString + ":shape"
                         '既存の図形を削除
-                        For Each shape_ In objShapes
-                            Dim adr As String() = CStr(shape_.Name).Split(":"c)
+                        For Each objShape In objShapes
+                            Dim adr As String() = CStr(objShape.Name).Split(":"c)
                             If adr.Length = 2 Then
                                 Dim iRow_iCol As String() = adr(0).Split(","c)
                                 If iRow_iCol.Length = 2 Then
                                     If iRow_iCol(0) = iRowNo.ToString AndAlso iRow_iCol(1) = iColNo.ToString Then
-                                        shape_.Delete()
+                                        objShape.Delete()
                                     End If
                                 End If
                             End If
-                            MRComObject(shape_)
+                            MRComObject(objShape)
                         Next
                         ePhase = 6
                         '選択した場所に図形を追加
@@ -1360,10 +1360,10 @@ Module mduExcel
                             objLine = objPolyL.Line
                             objLine.Weight = 1.1    'Line thickness
                             objLine.ForeColor.RGB = RGB(0, 0, 0) 'Line color
-                            Dim fill_ = objPolyL.Fill
-                            fill_.Visible = False              'Fill transparent
+                            Dim objFill = objPolyL.Fill
+                            objFill.Visible = False              'Fill transparent
                             MRComObject(objLine)
-                            MRComObject(fill_)
+                            MRComObject(objFill)
                             MRComObject(objPolyL)
                         End If
                         ePhase = 7

@@ -67,7 +67,7 @@ Friend Module AppHarness
     Public Function Post(sBody As String) As String
         Using objClient As New WebClient With {.Encoding = Text.Encoding.UTF8}
             objClient.Headers(HttpRequestHeader.ContentType) = "application/x-www-form-urlencoded; charset=UTF-8"
-            Return objClient.UploadString("http://localhost:" & SoundInServer.cSREVER_PORT & "/", sBody).TrimEnd()
+            Return objClient.UploadString("http://localhost:" & SoundInServer.cSERVER_PORT & "/", sBody).TrimEnd()
         End Using
     End Function
 

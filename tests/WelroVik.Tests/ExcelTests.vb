@@ -317,7 +317,7 @@ Public Class ExcelTests
         Say("座標J列9行目")
         Assert.AreEqual("入力できるセルは A1からH8 の範囲内です", Say("8"))
         Edit("window", "minimized")
-        Assert.AreEqual(mduExcel.cER_XL_MINIMAIZED, Say("8"))
+        Assert.AreEqual(mduExcel.cER_XL_MINIMIZED, Say("8"))
         Assert.IsNull(Entry("cell", "J9"))
         Book("Book.txt", "active|B5")
         Assert.AreEqual("Excelのファイル名に、お試しが含まれていません", Say("8"))

@@ -141,7 +141,7 @@ Public Class MainFormTests
 
     ''' <summary>Sends a request as it stands (a client would drop "..") and returns the whole answer.</summary>
     Private Function RawGet(sPath As String) As String
-        Using objTcp As New Net.Sockets.TcpClient("localhost", CInt(SoundInServer.cSREVER_PORT))
+        Using objTcp As New Net.Sockets.TcpClient("localhost", CInt(SoundInServer.cSERVER_PORT))
             Dim objStream = objTcp.GetStream()
             Dim aryRequest = Text.Encoding.ASCII.GetBytes("GET " & sPath & " HTTP/1.0" & vbCrLf & "Host: localhost" & vbCrLf & vbCrLf)
             objStream.Write(aryRequest, 0, aryRequest.Length)
