@@ -153,7 +153,7 @@ Public Class SoundInServer
                         'データ処理
                         If gvIsMute Then
                             rtnMsg = "'一時停止中です。"
-                        ElseIf mduEditorCtl.gCmdArg1 = "editor" Then
+                        ElseIf mduEditorCtl.gCmdArg1 = mduEditorCtl.cEDITOR_MODE Then
                             If cLimitActiveTime.Available Then
                                 rtnMsg = mduEditorCtl.CopyToEditor(inputStr.Substring(3), modeFlags)
                             Else
@@ -169,13 +169,13 @@ Public Class SoundInServer
                 End If
             End If
         ElseIf body.IndexOf("inpmode_req=") = 0 Then
-            If mduEditorCtl.gCmdArg1 = "editor" Or My.Settings.continuous Then
+            If mduEditorCtl.gCmdArg1 = mduEditorCtl.cEDITOR_MODE Or My.Settings.continuous Then
                 modeFlags = modeFlags Or mduExcel.eMODE_FLAG.Continuous
             Else
                 modeFlags = modeFlags And Not mduExcel.eMODE_FLAG.Continuous
             End If
             Dim inpmode As New InputModes(modeFlags)
-            If mduEditorCtl.gCmdArg1 = "editor" Then
+            If mduEditorCtl.gCmdArg1 = mduEditorCtl.cEDITOR_MODE Then
                 inpmode.Number = 0
                 inpmode.KeepCellFormat = 1
             End If

@@ -24,7 +24,7 @@ Public Class clsWScript
         End If
         ' ｈｔｔｐ.ｓｙｓのポート８０８９の実行権限が有効かどうかを確認
         ExecWsh(cVBS_LIST_ALC)
-        If mOutStr.IndexOf("8089") < 0 Then
+        If mOutStr.IndexOf(SoundInServer.cSERVER_PORT) < 0 Then
             MessageBox.Show("本ソフトウェアを使用するにはローカルhttpサーバー機能を有効にする必要かあります。" & vbCrLf & "次の画面でデバイスに変更を加えることを許可して下さい。")
             ' ｈｔｔｐ.ｓｙｓのポート８０８９に実行権限を設定
             ExecWsh(cVBS_ADD_ALC)
@@ -32,7 +32,7 @@ Public Class clsWScript
             ExecWsh(cVBS_LIST_ALC)
             ' The second listing decides the result. A cancelled or failed add leaves "8089"
             ' absent and clears the stored flag, so the next call tries again.
-            If mOutStr.IndexOf("8089") < 0 Then
+            If mOutStr.IndexOf(SoundInServer.cSERVER_PORT) < 0 Then
                 MessageBox.Show("処理がキャンセルされたかまたはエラーが発生しました。" & vbCrLf & "エラーが発生する場合はセキュリティーソフトを停止してから" & _
                                 vbCrLf & "本ソフトを再起動してみて下さい。")
                 My.Settings.UrlAlcOk = ""

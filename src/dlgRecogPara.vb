@@ -139,7 +139,7 @@ Public Class dlgRecogPara
     Private Sub chkSpeachLoc_Click(sender As System.Object, e As System.EventArgs) Handles chkSpeachLoc.Click
         If (Me.txtGuideRow.Text = "" AndAlso Me.txtGuideCol.Text = "") Then
             chkSpeachLoc.Checked = False
-            MessageBox.Show("列名読み上げ行, 行名読み上げ列 の" & Chr(13) & Chr(10) & "いずれかに値がセットされている場合のみ" & Chr(13) & Chr(10) & "チェックＯＮにできます。")
+            MessageBox.Show("列名読み上げ行, 行名読み上げ列 の" & vbCrLf & "いずれかに値がセットされている場合のみ" & vbCrLf & "チェックＯＮにできます。")
         End If
     End Sub
 
@@ -188,7 +188,7 @@ Public Class dlgRecogPara
         End If
 
         ' When the tool is started for the editor, the dialog opens on the Editor tab.
-        If (mduEditorCtl.gCmdArg1 = "editor") Then
+        If (mduEditorCtl.gCmdArg1 = mduEditorCtl.cEDITOR_MODE) Then
             tabControl1.SelectedTab = tabEditor
             chkAppendMaru.Focus()
 

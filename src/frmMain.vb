@@ -71,12 +71,12 @@ Public Class frmMain
         ' starts at 255, so the first call normally takes this branch.
         If Not (ret = gLastLicense) Then
             gLastLicense = ret
-            If gCmdArg1 = "editor" Then
+            If gCmdArg1 = cEDITOR_MODE Then
                 OnClntMsg("Excelの代わりに NotePad または TeraPad へ入力します。")
             End If
             If Not (gLastLicense = eAUTHORIZ.Licen) Then
                 Dim mes = "プログラムはお試し版モードで実行中です。" & vbCrLf
-                If gCmdArg1 = "editor" Then
+                If gCmdArg1 = cEDITOR_MODE Then
                     mes = mes & "　1日" & (20).ToString & "分まで利用できます。" & vbCrLf
                 Else
                     mes = mes & "　入力できるセルの範囲は A1～ H8 に限られます。" & vbCrLf &
@@ -235,7 +235,7 @@ Public Class frmMain
             Call clsLicClnt.OnLoadMain(Me)
             SoundInServer.thrMsg = New delMessage(AddressOf OnClntMsg)
             ' The + prefix accepts any host name on port 8089. RestartHttp uses the same prefix.
-            server.Start("http://+:8089/")
+            server.Start("http://+:" & SoundInServer.cSERVER_PORT & "/")
             OnClntMsg("httpサーバーを開始しました")
             ' The handler is set before the first OnChgBtnEnbl call. A status passed as the second
             ' argument overrides the stored one.
@@ -395,7 +395,7 @@ Public Class frmMain
         ' The timer is off while the check runs so a slow tick cannot re-enter. In editor mode
         ' only the trial time limit is checked, and only in trial mode.
         tmrWatch.Enabled = False
-        If Not gCmdArg1 = "editor" Then
+        If Not gCmdArg1 = cEDITOR_MODE Then
             WatchExcelOpen()
         ElseIf gOtameshiMode Then
             cLimitActiveTime.OnTimerTick(tmrWatch, sender, e)
@@ -450,7 +450,7 @@ Public Class frmMain
                 Await Task.Run(Sub()
                                    server.Stop()
                                    Thread.Sleep(100)
-                                   server.Start("http://+:8089/")
+                                   server.Start("http://+:" & SoundInServer.cSERVER_PORT & "/")
                                    StopBrowser()
                                    Thread.Sleep(200)
                                    StartBrowser()

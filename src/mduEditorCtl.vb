@@ -32,7 +32,7 @@ Module mduEditorCtl
         Dim lowerFlag As Boolean = (lowerNum <> 0)
         Dim removeSpNum As Integer = CInt(modeFlags And mduExcel.eMODE_FLAG.RemoveSpace)
         Dim removeSpace As Boolean = (removeSpNum <> 0)
-        If value = "小文字モード" OrElse value = "大文字モード" OrElse value = "空白除去" OrElse value = "空白除去しない" Then
+        If value = mduExcel.cLOWERCASE_MODE OrElse value = mduExcel.cUPPERCASE_MODE OrElse value = mduExcel.cREMOVE_SPACE OrElse value = mduExcel.cKEEP_SPACE Then
             Return value
         End If
 

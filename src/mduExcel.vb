@@ -1147,10 +1147,10 @@ Module mduExcel
                 ' A prefix ending in "=" is removed both with and without spaces. "ABC=" removes
                 ' "ABC =" and "ABC=". "A B=" removes "A B =" and "AB=".
                 If prfx.Length >= 2 AndAlso prfx(prfx.Length - 1) = "="c Then
-                    If prfx(prfx.Length - 2) <> ChrW(&H20S) Then
+                    If prfx(prfx.Length - 2) <> " "c Then
                         prfx = prfx.Substring(0, prfx.Length - 1) & " ="
                     End If
-                    prfx2 = prfx.Replace(ChrW(&H20S), "")
+                    prfx2 = prfx.Replace(" ", "")
                 End If
                 bf.Replace(prfx, "")
                 If prfx2 <> "" Then bf.Replace(prfx2, "")

@@ -25,7 +25,7 @@ Public Class EditorTests
         Environment.SetEnvironmentVariable(cNOTEPAD, Nothing)
         Environment.SetEnvironmentVariable(cTERAPAD, Nothing)
         Try
-            mduEditorCtl.gCmdArg1 = "editor"
+            mduEditorCtl.gCmdArg1 = mduEditorCtl.cEDITOR_MODE
             body()
         Finally
             mduEditorCtl.gCmdArg1 = ""
