@@ -133,9 +133,6 @@ Public Class SoundInServer
         End Using
         Dim rtnMsg As String = "POST DATA エラー"
 
-        Dim sw As New Stopwatch()
-        sw.Start()
-
         If body.IndexOf("parameter1=") = 0 Then
             Dim inputStr As String = body.Substring("parameter1=".Length)
             inputStr = Uri.UnescapeDataString(inputStr)
@@ -157,7 +154,7 @@ Public Class SoundInServer
                             If cLimitActiveTime.Available Then
                                 rtnMsg = mduEditorCtl.CopyToEditor(inputStr.Substring(3), modeFlags)
                             Else
-                                rtnMsg = "お試し版モードでの Notepad,TeraPad 編集時間の制限：1日" & CInt(20).ToString & "分を超えました。"
+                                rtnMsg = "お試し版モードでの Notepad,TeraPad 編集時間の制限：1日" & (20).ToString & "分を超えました。"
                             End If
                         Else
                             rtnMsg = mduExcel.XlWindowStatus()
@@ -181,8 +178,6 @@ Public Class SoundInServer
             End If
             rtnMsg = JsonConvert.SerializeObject(inpmode)
         End If
-
-        sw.Stop()
 
         httpResponse.StatusCode = HttpStatusCode.OK
         Using writer = New StreamWriter(httpResponse.OutputStream, Encoding.UTF8)

@@ -13,7 +13,7 @@ Public Class dlgInstEStart
         Try
             Dim regkey As Microsoft.Win32.RegistryKey = _
                 Microsoft.Win32.Registry.LocalMachine.OpenSubKey(subKey, False)
-            keyValue = CType(regkey.GetValue("ProductName").ToString(), String)
+            keyValue = regkey.GetValue("ProductName").ToString()
             regkey.Close()
         Catch ex As Exception
         End Try

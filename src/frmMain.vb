@@ -489,7 +489,7 @@ Public Class frmMain
                     If gStatusArg2 Is Nothing _
                       AndAlso Not btnBuy.Text = cGET_LIC _
                       AndAlso Not (SettingsStatus >= eStatus.Payment) Then
-                        Dim reg = Await clsLicClnt.CheckRegisterd(Nothing)  '第２のライセンスの値を更新
+                        Await clsLicClnt.CheckRegisterd(Nothing)  '第２のライセンスの値を更新
                     End If
                 End If
             Else
@@ -515,7 +515,7 @@ Public Class frmMain
                     Me.Close()
                 End If
             Else
-                Dim b = Await clsLicClnt.BuyRequest(Me)
+                Await clsLicClnt.BuyRequest(Me)
             End If
         Catch ex As Exception
             WriteErr("exception btnBuy_Click: {0}", ex.Message)
@@ -526,7 +526,7 @@ Public Class frmMain
     ''' </summary>
     Private Async Sub btnImpLic_Click(sender As Object, e As EventArgs) Handles btnImpLic.Click
         Try
-            Dim b = Await clsLicClnt.DownloadLicense()
+            Await clsLicClnt.DownloadLicense()
         Catch ex As Exception
             WriteErr("exception btnImpLic_Click: {0}", ex.Message)
         End Try

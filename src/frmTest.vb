@@ -13,8 +13,6 @@ Public Class frmTest
     Private Sub btnSettings_Click(sender As Object, e As EventArgs) Handles btnSettings.Click
         Try
             Using dlg As New dlgRecogPara
-                Dim keepng As Boolean = My.Settings.KeepCellFormat
-                Dim contng As Boolean = My.Settings.continuous
                 dlg.TransferLic2 = False
                 dlg.ShowDialog()
             End Using

@@ -28,10 +28,8 @@ Module mduEditorCtl
     End Function
 
     Public Function CopyToEditor(value As String, modeFlags As mduExcel.eMODE_FLAG) As String
-        Dim lowerNum As Integer = CInt(modeFlags And mduExcel.eMODE_FLAG.LowerCase)
-        Dim lowerFlag As Boolean = (lowerNum <> 0)
-        Dim removeSpNum As Integer = CInt(modeFlags And mduExcel.eMODE_FLAG.RemoveSpace)
-        Dim removeSpace As Boolean = (removeSpNum <> 0)
+        Dim lowerFlag As Boolean = CBool(modeFlags And mduExcel.eMODE_FLAG.LowerCase)
+        Dim removeSpace As Boolean = CBool(modeFlags And mduExcel.eMODE_FLAG.RemoveSpace)
         If value = mduExcel.cLOWERCASE_MODE OrElse value = mduExcel.cUPPERCASE_MODE OrElse value = mduExcel.cREMOVE_SPACE OrElse value = mduExcel.cKEEP_SPACE Then
             Return value
         End If

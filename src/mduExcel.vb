@@ -439,7 +439,6 @@ Module mduExcel
     Public Function RunMacroSub(macroName As String, Optional param As String = "") As String
         Dim res As String = ""
         Dim objXls As Object = Nothing
-        res = ""
         Try
             Try
                 objXls = GetObject(, "Excel.Application") 'すでに起動済みのインスタンスの取得
@@ -749,8 +748,7 @@ Module mduExcel
             If nFormat = "G/標準" Then
                 Return eVAR_TYPE.Gen
             ElseIf nFormat = "@" Then
-                eTyp = eVAR_TYPE.Str
-                Return eTyp
+                Return eVAR_TYPE.Str
             End If
 
             If nFormat.IndexOf("yyyy") >= 0 OrElse
@@ -1163,7 +1161,7 @@ Module mduExcel
             While idx < iLen
                 Dim ch As Integer = AscW(strBefore(idx))
                 'アルファベットの大文字だけ抽出
-                If &H41S <= ch AndAlso ch <= &H5AS Then
+                If &H41 <= ch AndAlso ch <= &H5A Then
                     If bLowerCase Then
                         strAfter += (strBefore(idx) & "").ToLower
                     Else
@@ -1190,8 +1188,8 @@ Module mduExcel
                     Dim chNext As Char = strAfter(idx + 1)
                     Dim chAfter As Integer = AscW(strAfter(idx + 2))
                     bf2.Append(strAfter(idx) & "")
-                    If chNext = " "c AndAlso &H21S <= ch AndAlso ch <= &H7ES AndAlso
-                           &H20S <= chAfter AndAlso chAfter <= &H7ES Then
+                    If chNext = " "c AndAlso &H21 <= ch AndAlso ch <= &H7E AndAlso
+                           &H20 <= chAfter AndAlso chAfter <= &H7E Then
                         idx += 1
                     End If
                     idx += 1
@@ -1696,11 +1694,11 @@ Module mduExcel
     Private Function GuideColumnInt() As Integer
         If String.IsNullOrEmpty(My.Settings.guideCol) Then Return 0
         Dim cCol As String = My.Settings.guideCol.ToUpper
-        Dim res As Integer = Asc(cCol(0)) - &H41S + 1
+        Dim res As Integer = Asc(cCol(0)) - &H41 + 1
         If res <= 0 Or 26 < res Then Return 0
         If cCol.Length >= 2 Then
             res *= 26
-            Dim res2 As Integer = Asc(cCol(1)) - &H41S + 1
+            Dim res2 As Integer = Asc(cCol(1)) - &H41 + 1
             If res2 <= 0 Or 26 < res2 Then Return 0
             res += res2
         End If
@@ -1730,8 +1728,8 @@ Module mduExcel
         Dim bufr As New Text.StringBuilder(strText)
         For idx As Integer = 0 To bufr.Length - 1
             Dim acode As Integer = Asc(bufr(idx))
-            If &H61S <= acode AndAlso acode <= &H7AS Then
-                acode = (acode - &H61S) + &H41S
+            If &H61 <= acode AndAlso acode <= &H7A Then
+                acode = (acode - &H61) + &H41
                 bufr(idx) = Chr(acode)
             End If
         Next
@@ -1744,8 +1742,8 @@ Module mduExcel
         Dim bufr As New Text.StringBuilder(strText)
         For idx As Integer = 0 To bufr.Length - 1
             Dim acode As Integer = Asc(bufr(idx))
-            If &H41S <= acode AndAlso acode <= &H5AS Then
-                acode = (acode - &H41S) + &H61S
+            If &H41 <= acode AndAlso acode <= &H5A Then
+                acode = (acode - &H41) + &H61
                 bufr(idx) = Chr(acode)
             End If
         Next
