@@ -22,7 +22,6 @@ Module mduExcel
         ''' change, so saving the book also clears the history.
         ''' </summary>
         Public Function SheetChanged(ByVal path As String, sheet As String, dLastSaveTime As DateTime) As Boolean
-            'return 値を正しく返すように修正
             If path = "" Then
                 If SheetName = sheet Then
                     Return False
@@ -376,15 +375,15 @@ Module mduExcel
     Public Sub WatchExcelOpen()
 #Region "Check excel is open"
         ' At most 255 characters of the caption are read.
-        Dim sw As StringBuilder = New StringBuilder(256)
+        Dim sbCaption As StringBuilder = New StringBuilder(256)
 
         Dim sCaption As String = ""
         Dim lXlHwnd As Long = 0
         Try
 
             lXlHwnd = CLng(FindWindow("XLMAIN", Nothing))
-            If lXlHwnd <> 0 AndAlso GetWindowText(lXlHwnd, sw, sw.Capacity) Then
-                sCaption = sw.ToString
+            If lXlHwnd <> 0 AndAlso GetWindowText(lXlHwnd, sbCaption, sbCaption.Capacity) Then
+                sCaption = sbCaption.ToString
             End If
             If mXlsWinTitle <> sCaption Then
                 mXlsWinTitle = sCaption
@@ -640,7 +639,6 @@ Module mduExcel
                                 ' Keeps only the five most recent writes; the oldest is at index
                                 ' 0.
                                 mHistory.Add(objHist)
-                                '履歴スタックの操作でロックされるよう修正
                                 SyncLock mHistory
                                     If mHistory.Count > 5 Then
                                         mHistory.RemoveAt(0)
