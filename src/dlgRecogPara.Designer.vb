@@ -40,7 +40,7 @@ Partial Class dlgRecogPara
         Me.txtGuideCol = New System.Windows.Forms.TextBox()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.Label9 = New System.Windows.Forms.Label()
-        Me.chkSpeachLoc = New System.Windows.Forms.CheckBox()
+        Me.chkSpeechLoc = New System.Windows.Forms.CheckBox()
         Me.Label13 = New System.Windows.Forms.Label()
         Me.Label14 = New System.Windows.Forms.Label()
         Me.Label15 = New System.Windows.Forms.Label()
@@ -60,7 +60,7 @@ Partial Class dlgRecogPara
         Me.rdoMoveRight = New System.Windows.Forms.RadioButton()
         Me.rdoMoveNone = New System.Windows.Forms.RadioButton()
         Me.Label10 = New System.Windows.Forms.Label()
-        Me.chkContinous = New System.Windows.Forms.CheckBox()
+        Me.chkContinuous = New System.Windows.Forms.CheckBox()
         Me.tabControl1 = New System.Windows.Forms.TabControl()
         Me.tabExcel = New System.Windows.Forms.TabPage()
         Me.tabMacro = New System.Windows.Forms.TabPage()
@@ -242,15 +242,15 @@ Partial Class dlgRecogPara
         Me.Label9.TabIndex = 12
         Me.Label9.Text = "(A～)"
         '
-        'chkSpeachLoc
+        'chkSpeechLoc
         '
-        Me.chkSpeachLoc.AutoSize = True
-        Me.chkSpeachLoc.Location = New System.Drawing.Point(15, 98)
-        Me.chkSpeachLoc.Name = "chkSpeachLoc"
-        Me.chkSpeachLoc.Size = New System.Drawing.Size(214, 16)
-        Me.chkSpeachLoc.TabIndex = 12
-        Me.chkSpeachLoc.Text = "数値入力時に（数値、行、列）読み上げ"
-        Me.chkSpeachLoc.UseVisualStyleBackColor = True
+        Me.chkSpeechLoc.AutoSize = True
+        Me.chkSpeechLoc.Location = New System.Drawing.Point(15, 98)
+        Me.chkSpeechLoc.Name = "chkSpeechLoc"
+        Me.chkSpeechLoc.Size = New System.Drawing.Size(214, 16)
+        Me.chkSpeechLoc.TabIndex = 12
+        Me.chkSpeechLoc.Text = "数値入力時に（数値、行、列）読み上げ"
+        Me.chkSpeechLoc.UseVisualStyleBackColor = True
         '
         'Label13
         '
@@ -381,7 +381,7 @@ Partial Class dlgRecogPara
         '
         Me.GroupBox2.Controls.Add(Me.grpAutoMove)
         Me.GroupBox2.Controls.Add(Me.Label10)
-        Me.GroupBox2.Controls.Add(Me.chkContinous)
+        Me.GroupBox2.Controls.Add(Me.chkContinuous)
         Me.GroupBox2.Controls.Add(Me.chkKeepFormat)
         Me.GroupBox2.Controls.Add(Me.Label14)
         Me.GroupBox2.Controls.Add(Me.Label6)
@@ -391,7 +391,7 @@ Partial Class dlgRecogPara
         Me.GroupBox2.Controls.Add(Me.Label8)
         Me.GroupBox2.Controls.Add(Me.Label13)
         Me.GroupBox2.Controls.Add(Me.Label9)
-        Me.GroupBox2.Controls.Add(Me.chkSpeachLoc)
+        Me.GroupBox2.Controls.Add(Me.chkSpeechLoc)
         Me.GroupBox2.Location = New System.Drawing.Point(5, 216)
         Me.GroupBox2.Name = "GroupBox2"
         Me.GroupBox2.Size = New System.Drawing.Size(396, 217)
@@ -453,15 +453,15 @@ Partial Class dlgRecogPara
         Me.Label10.TabIndex = 33
         Me.Label10.Text = "(次の入力までの待ち時間が短くなる代わりに ヘッドセットなどが" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "必要になります)"
         '
-        'chkContinous
+        'chkContinuous
         '
-        Me.chkContinous.AutoSize = True
-        Me.chkContinous.Location = New System.Drawing.Point(15, 122)
-        Me.chkContinous.Name = "chkContinous"
-        Me.chkContinous.Size = New System.Drawing.Size(243, 16)
-        Me.chkContinous.TabIndex = 32
-        Me.chkContinous.Text = "復唱完了を待たずに次の音声入力を開始する"
-        Me.chkContinous.UseVisualStyleBackColor = True
+        Me.chkContinuous.AutoSize = True
+        Me.chkContinuous.Location = New System.Drawing.Point(15, 122)
+        Me.chkContinuous.Name = "chkContinuous"
+        Me.chkContinuous.Size = New System.Drawing.Size(243, 16)
+        Me.chkContinuous.TabIndex = 32
+        Me.chkContinuous.Text = "復唱完了を待たずに次の音声入力を開始する"
+        Me.chkContinuous.UseVisualStyleBackColor = True
         '
         'tabControl1
         '
@@ -754,7 +754,7 @@ Partial Class dlgRecogPara
     Friend WithEvents txtGuideCol As System.Windows.Forms.TextBox
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents Label9 As System.Windows.Forms.Label
-    Friend WithEvents chkSpeachLoc As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSpeechLoc As System.Windows.Forms.CheckBox
     Friend WithEvents Label13 As System.Windows.Forms.Label
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents Label15 As System.Windows.Forms.Label
@@ -777,7 +777,7 @@ Partial Class dlgRecogPara
     Friend WithEvents chkAppendMaru As System.Windows.Forms.CheckBox
     Friend WithEvents txtMaruItems As System.Windows.Forms.TextBox
     Friend WithEvents Label10 As System.Windows.Forms.Label
-    Friend WithEvents chkContinous As System.Windows.Forms.CheckBox
+    Friend WithEvents chkContinuous As System.Windows.Forms.CheckBox
     Friend WithEvents tabTransferLic As System.Windows.Forms.TabPage
     Friend WithEvents Label11 As System.Windows.Forms.Label
     Friend WithEvents btnExportLic As System.Windows.Forms.Button

@@ -21,13 +21,13 @@ Public Class dlgRecogPara
         txtClear.Text = My.Settings.clearCell
 
         txtCdPrefix.Text = My.Settings.CodePrefix
-        chkSpeachLoc.Checked = My.Settings.guidePos
+        chkSpeechLoc.Checked = My.Settings.guidePos
         chkKeepFormat.Checked = My.Settings.KeepCellFormat
 
         chkAppendMaru.Checked = My.Settings.AppendMaru
         chkAppendQuestion.Checked = My.Settings.AppendQuestion
         chkAppendKaigyo.Checked = My.Settings.AppendCrLf
-        chkContinous.Checked = My.Settings.continuous
+        chkContinuous.Checked = My.Settings.continuous
 
         ' Any stored value that is not Right or Bottom falls back to no move.
         Select Case My.Settings.autoMove
@@ -84,13 +84,13 @@ Public Class dlgRecogPara
         My.Settings.clearCell = txtClear.Text.Trim()
 
         My.Settings.CodePrefix = txtCdPrefix.Text.Trim()
-        My.Settings.guidePos = chkSpeachLoc.Checked
+        My.Settings.guidePos = chkSpeechLoc.Checked
         My.Settings.KeepCellFormat = chkKeepFormat.Checked
 
         My.Settings.AppendMaru = chkAppendMaru.Checked
         My.Settings.AppendQuestion = chkAppendQuestion.Checked
         My.Settings.AppendCrLf = chkAppendKaigyo.Checked
-        My.Settings.continuous = chkContinous.Checked
+        My.Settings.continuous = chkContinuous.Checked
 
         ' This mapping must stay the reverse of the Select in Load.
         If (rdoMoveRight.Checked) Then
@@ -128,7 +128,7 @@ Public Class dlgRecogPara
     ''' </summary>
     Private Sub txtGuideRow_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtGuideRow.Validating, txtGuideCol.Validating
         If (Me.txtGuideRow.Text = "" AndAlso Me.txtGuideCol.Text = "") Then
-            chkSpeachLoc.Checked = False
+            chkSpeechLoc.Checked = False
         End If
     End Sub
 
@@ -136,9 +136,9 @@ Public Class dlgRecogPara
     ''' When both guide fields are empty, the box is turned off whatever the click did, and the user
     ''' is told why.
     ''' </summary>
-    Private Sub chkSpeachLoc_Click(sender As System.Object, e As System.EventArgs) Handles chkSpeachLoc.Click
+    Private Sub chkSpeechLoc_Click(sender As System.Object, e As System.EventArgs) Handles chkSpeechLoc.Click
         If (Me.txtGuideRow.Text = "" AndAlso Me.txtGuideCol.Text = "") Then
-            chkSpeachLoc.Checked = False
+            chkSpeechLoc.Checked = False
             MessageBox.Show("列名読み上げ行, 行名読み上げ列 の" & vbCrLf & "いずれかに値がセットされている場合のみ" & vbCrLf & "チェックＯＮにできます。")
         End If
     End Sub

@@ -25,7 +25,7 @@ Partial Class frmTest
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmTest))
         Me.btnOprXls = New System.Windows.Forms.Button()
         Me.txtInpStr = New System.Windows.Forms.TextBox()
-        Me.cmbINpStr = New System.Windows.Forms.ComboBox()
+        Me.cmbInpStr = New System.Windows.Forms.ComboBox()
         Me.btnDic = New System.Windows.Forms.Button()
         Me.btnSettings = New System.Windows.Forms.Button()
         Me.btnText = New System.Windows.Forms.Button()
@@ -49,14 +49,14 @@ Partial Class frmTest
         Me.txtInpStr.Size = New System.Drawing.Size(274, 58)
         Me.txtInpStr.TabIndex = 1
         '
-        'cmbINpStr
+        'cmbInpStr
         '
-        Me.cmbINpStr.FormattingEnabled = True
-        Me.cmbINpStr.Items.AddRange(New Object() {"左に進む", "右に進む", "上に上がる", "下に下がる", "クリア", "座標(column)列(row)行目"})
-        Me.cmbINpStr.Location = New System.Drawing.Point(12, 5)
-        Me.cmbINpStr.Name = "cmbINpStr"
-        Me.cmbINpStr.Size = New System.Drawing.Size(274, 20)
-        Me.cmbINpStr.TabIndex = 2
+        Me.cmbInpStr.FormattingEnabled = True
+        Me.cmbInpStr.Items.AddRange(New Object() {"左に進む", "右に進む", "上に上がる", "下に下がる", "クリア", "座標(column)列(row)行目"})
+        Me.cmbInpStr.Location = New System.Drawing.Point(12, 5)
+        Me.cmbInpStr.Name = "cmbInpStr"
+        Me.cmbInpStr.Size = New System.Drawing.Size(274, 20)
+        Me.cmbInpStr.TabIndex = 2
         '
         'btnDic
         '
@@ -102,7 +102,7 @@ Partial Class frmTest
         Me.Controls.Add(Me.btnText)
         Me.Controls.Add(Me.btnDic)
         Me.Controls.Add(Me.btnSettings)
-        Me.Controls.Add(Me.cmbINpStr)
+        Me.Controls.Add(Me.cmbInpStr)
         Me.Controls.Add(Me.txtInpStr)
         Me.Controls.Add(Me.btnOprXls)
         Me.Name = "frmTest"
@@ -114,7 +114,7 @@ Partial Class frmTest
 
     Friend WithEvents btnOprXls As Button
     Friend WithEvents txtInpStr As TextBox
-    Friend WithEvents cmbINpStr As ComboBox
+    Friend WithEvents cmbInpStr As ComboBox
     Friend WithEvents btnDic As Button
     Friend WithEvents btnSettings As Button
     Friend WithEvents btnText As Button

@@ -26,8 +26,8 @@ Public Class frmTest
         End Using
     End Sub
 
-    Private Sub cmbINpStr_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbINpStr.SelectedIndexChanged
-        txtInpStr.Text = cmbINpStr.SelectedItem
+    Private Sub cmbInpStr_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbInpStr.SelectedIndexChanged
+        txtInpStr.Text = cmbInpStr.SelectedItem
     End Sub
     Private Function IsWebView2Installed() As Boolean
         Dim bRet As Boolean = False
