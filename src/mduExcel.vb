@@ -740,7 +740,6 @@ Module mduExcel
     ''' "#,##0_ " is Num, "\#,##0" is Cur.
     ''' </summary>
     Private Function GetVarType(nFormat As String) As eVAR_TYPE
-        Dim eTyp As eVAR_TYPE = eVAR_TYPE.Gen
         Dim eStep As Integer = 0
         Try
             If nFormat = "G/標準" Then
@@ -793,7 +792,7 @@ Module mduExcel
         Catch ex As Exception
             WriteErr("exception mduExcel.GetVarType : {0}, {1}", ex.Message, eStep)
         End Try
-        Return eTyp
+        Return eVAR_TYPE.Gen
     End Function
     ''' <summary>
     ''' With NumberOnly the whole text must read as a number; otherwise it goes through
